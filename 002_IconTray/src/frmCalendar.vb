@@ -1,0 +1,6 @@
+''' <summary>
+''' Two months side by side at 24 points fill the form.
+''' </summary>
+Public Class frmCalendar
+
+End Class
