@@ -1,0 +1,118 @@
+using System;
+using System.Collections.Generic;
+using System.Diagnostics;
+using System.IO;
+using System.Linq;
+using System.Reflection;
+using System.Windows.Forms;
+
+[assembly: Xunit.CollectionBehavior(DisableTestParallelization = true)]
+
+// Drives the programs' forms from the tests: reads their controls, answers the modal windows they
+// open, and gives each test a folder of its own as the working directory.
+static class FormDriver
+{
+    public static T Get<T>(object owner, string name)
+    {
+        Type type = owner as Type ?? owner.GetType();
+        for (; type != null; type = type.BaseType)
+        {
+            FieldInfo field = type.GetField(name, BindingFlags.Instance | BindingFlags.Static | BindingFlags.Public | BindingFlags.NonPublic);
+            if (field != null)
+                return (T)field.GetValue(owner is Type ? null : owner);
+        }
+        throw new MissingFieldException(owner.ToString(), name);
+    }
+
+    public static void Set(object owner, string name, object value)
+    {
+        owner.GetType().GetField(name, BindingFlags.Instance | BindingFlags.NonPublic).SetValue(owner, value);
+    }
+
+    public static object Call(object owner, string name, params object[] args)
+    {
+        MethodInfo method = owner.GetType().GetMethod(name, BindingFlags.Instance | BindingFlags.Static | BindingFlags.Public | BindingFlags.NonPublic);
+        try { return method.Invoke(owner, args); }
+        catch (TargetInvocationException e) { throw e.InnerException; }
+    }
+
+    // Texts of every modal window answered so far: the caption, then the message or the prompt.
+    public static readonly List<string> Seen = new List<string>();
+
+    // Answers the modal windows that open next, one answer each in turn: an answer names the
+    // button to press ("OK", "Cancel", "Yes", ...), or "=text" to type text into the window's box
+    // (a file dialog's file name) and press its accept button (OK, Open, Save).
+    public static void Answer(params string[] answers)
+    {
+        Queue<string> queue = new Queue<string>(answers);
+        HashSet<Form> known = new HashSet<Form>(Application.OpenForms.Cast<Form>());
+        Timer timer = new Timer { Interval = 100 };
+        timer.Tick += delegate
+        {
+            Form dialog = Application.OpenForms.Cast<Form>().FirstOrDefault(f => f.Modal && f.Visible && !known.Contains(f));
+            if (dialog == null) return;
+            known.Add(dialog);
+            Seen.Add(dialog.Text + "|" + MessageOf(dialog));
+            string answer = queue.Dequeue();
+            if (queue.Count == 0) timer.Stop();
+            if (answer.StartsWith("="))
+            {
+                Control box = (Control)All<TextBox>(dialog).FirstOrDefault() ?? All<ComboBox>(dialog).First(c => c.DropDownStyle == ComboBoxStyle.DropDown);
+                box.Text = answer.Substring(1);
+                dialog.AcceptButton.PerformClick();
+                return;
+            }
+            All<Button>(dialog).First(b => b.Text.Replace("&", "") == answer).PerformClick();
+        };
+        timer.Start();
+    }
+
+    static string MessageOf(Form dialog)
+    {
+        FieldInfo text = dialog.GetType().GetField("msgbox_text", BindingFlags.Instance | BindingFlags.NonPublic);
+        return text != null ? (string)text.GetValue(dialog) : string.Join("|", All<Label>(dialog).Select(l => l.Text));
+    }
+
+    public static IEnumerable<T> All<T>(Control parent) where T : Control
+    {
+        foreach (Control c in parent.Controls)
+        {
+            if (c is T t) yield return t;
+            foreach (T inner in All<T>(c)) yield return inner;
+        }
+    }
+
+    // A new empty folder made the working directory; Dispose goes back and deletes it.
+    public sealed class Folder : IDisposable
+    {
+        readonly string previous = Environment.CurrentDirectory;
+        public readonly string Path = System.IO.Path.Combine(System.IO.Path.GetTempPath(), "test-" + Guid.NewGuid().ToString("N"));
+
+        public Folder()
+        {
+            Directory.CreateDirectory(Path);
+            Environment.CurrentDirectory = Path;
+            Seen.Clear();
+        }
+
+        public void Dispose()
+        {
+            foreach (Form f in Application.OpenForms.Cast<Form>().ToList()) f.Dispose();
+            Application.DoEvents();
+            Environment.CurrentDirectory = previous;
+            Directory.Delete(Path, true);
+        }
+    }
+
+    // Waits up to ten seconds for a condition that another process brings about.
+    public static bool WaitFor(Func<bool> condition)
+    {
+        Stopwatch watch = Stopwatch.StartNew();
+        while (!condition() && watch.ElapsedMilliseconds < 10000)
+        {
+            Application.DoEvents();
+            System.Threading.Thread.Sleep(100);
+        }
+        return condition();
+    }
+}
