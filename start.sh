@@ -8,7 +8,8 @@
 cd "$(dirname "$0")" || exit 1
 case "$1" in
   001*) exe=AccessToSDF.exe iomap= ;;
-  *) echo "usage: $0 001_AccessToSDF [arguments]" >&2; exit 2 ;;
+  002*) exe=IconTray.exe iomap=all ;;
+  *) echo "usage: $0 001_AccessToSDF|002_IconTray [arguments]" >&2; exit 2 ;;
 esac
 shift
 [ -f "bin/$exe" ] || dotnet build -v q || exit 1

@@ -15,7 +15,7 @@ Partial Public Class Form1
         Close()
     End Sub
 
-    Private Sub Form1_Load(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub Form1_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
 
         If sOS.StartsWith("Microsoft Windows NT 6") Then Button3.Visible = False
 
@@ -202,7 +202,7 @@ Partial Public Class Form1
             sColorName As String
 
         For Each sColorName In sColorDirs
-            cboTrayIconColors.Items.Add(sColorName.Substring(sColorName.LastIndexOf("\") + 1))
+            cboTrayIconColors.Items.Add(Path.GetFileName(sColorName))
         Next
 
         If hshAppSettings("Settings_TrayICOColorIndex") = Nothing Then
@@ -259,7 +259,7 @@ Partial Public Class Form1
         Visible = True
     End Sub
 
-    Private Sub aTimerDateTime_Tick(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub aTimerDateTime_Tick(ByVal sender As Object, ByVal e As System.EventArgs) Handles aTimerDateTime.Tick
 
         lWCSeconds = DateDiff("s", dtWP, Now)   'lWCSeconds = DateDiff(interval, Starting_date, Ending_date)
 
@@ -282,7 +282,7 @@ Partial Public Class Form1
 
     End Sub
 
-    Private Sub TimerSlideShow_Tick(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub TimerSlideShow_Tick(ByVal sender As Object, ByVal e As System.EventArgs) Handles TimerSlideShow.Tick
         DisplayImage.Close()
 
         If bSSCancel = True Then

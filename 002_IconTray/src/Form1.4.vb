@@ -178,7 +178,7 @@ Partial Public Class Form1 : Inherits System.Windows.Forms.Form
     End Sub
 
 
-    Private Sub cboResizeMode_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub cboResizeMode_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cboResizeMode.SelectedIndexChanged
         ' While bIgnored is set, index changes are not saved.
         If bIgnored Then Exit Sub
         hshAppSettings.item("Settings_ResizeModeIndex") = cboResizeMode.SelectedIndex
@@ -277,7 +277,7 @@ Partial Public Class Form1 : Inherits System.Windows.Forms.Form
         nSec = CInt(nTicks)
     End Sub
 
-    Private Sub cboTrayIconColors_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub cboTrayIconColors_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cboTrayIconColors.SelectedIndexChanged
         If bIgnored Then Exit Sub
         hshAppSettings.item("Settings_TrayICOColorIndex") = cboTrayIconColors.SelectedIndex
         ' Both flags are set before Close so the closing path sees that this close is a restart
@@ -360,7 +360,7 @@ Partial Public Class Form1 : Inherits System.Windows.Forms.Form
         D_BM.Dispose()
     End Sub
 
-    Private Sub btnSlideShow_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub btnSlideShow_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnSlideShow.Click
         bSSCancel = False
         TimerSlideShow.Enabled = True
         ' The combo text is a number of seconds, so "5" gives 5000 ms. Text that is not a number
@@ -404,7 +404,7 @@ Partial Public Class Form1 : Inherits System.Windows.Forms.Form
         lSSIndex += 1
     End Sub
 
-    Private Sub cboPCType_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub cboPCType_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cboPCType.SelectedIndexChanged
         If bIgnored Then Exit Sub
         hshAppSettings.item("Settings_PCType") = cboPCType.SelectedIndex
         ' The PC type change is applied by the same restart path as the tray icon colour.
@@ -413,11 +413,11 @@ Partial Public Class Form1 : Inherits System.Windows.Forms.Form
         Me.Close()
     End Sub
 
-    Private Sub cboSlideShowInterval_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub cboSlideShowInterval_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cboSlideShowInterval.SelectedIndexChanged
         hshAppSettings.item("Settings_SlideShowInterval") = cboSlideShowInterval.SelectedIndex
     End Sub
 
-    Private Sub btnDeleteFile_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub btnDeleteFile_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnDeleteFile.Click
         Dim r As Integer
         r = MessageBox.Show("Are you sure you want to delete """ & lstWallPapers.SelectedItems(0).ToString & """ from your hard drive?", "WARNING!", MessageBoxButtons.YesNo, MessageBoxIcon.Exclamation)
         If r = DialogResult.Yes Then
@@ -437,13 +437,13 @@ Partial Public Class Form1 : Inherits System.Windows.Forms.Form
         End If
     End Sub
 
-    Private Sub MenuItem24_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub MenuItem24_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuItem24.Click
         MenuItem24.Checked = Not MenuItem24.Checked
         StatusStrip1.Visible = MenuItem24.Checked
         ToolStripStatusLabel1.Visible = MenuItem24.Checked
     End Sub
 
-    Private Sub Button3_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub Button3_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles Button3.Click
         Dim sEXE As String = sAppPath & "taskbartrayicons.exe"
         If File.Exists(sEXE) Then
             Dim psi As New ProcessStartInfo
@@ -454,7 +454,7 @@ Partial Public Class Form1 : Inherits System.Windows.Forms.Form
         End If
     End Sub
 
-    Private Sub mnuSetPassword_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub mnuSetPassword_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuSetPassword.Click
         Dim f As New frmSetPassword
         Dim sPassword As String = DECRYPT(sGetMasterPassword) 'none if not set...
         If Not sPassword = "none" Then
@@ -483,7 +483,7 @@ Partial Public Class Form1 : Inherits System.Windows.Forms.Form
         End If
     End Sub
 
-    Private Sub chkPasswordRequired_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub chkPasswordRequired_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles chkPasswordRequired.CheckedChanged
         If bLoading = True Then Exit Sub
         If chkPasswordRequired.Checked = False Then
             Dim sPassword As String = DECRYPT(sGetMasterPassword) 'none if not set...

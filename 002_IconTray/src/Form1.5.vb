@@ -17,6 +17,49 @@ Partial Public Class Form1
 
     Friend WithEvents MenuItem29 As System.Windows.Forms.MenuItem
 
+    Private Const SPI_SETDESKWALLPAPER As Integer = 20
+
+    ' TRUECLOSED: the next Close really ends the program (otherwise it hides to the tray);
+    ' bRestart: start again after closing; bLoading and bIgnored keep the handlers still while Load
+    ' sets the controls; bClick: False while the code changes the wallpaper list.
+    Friend TRUECLOSED As Boolean = False
+    Friend bRestart As Boolean = False
+    Private bWriteAcess As Boolean = True
+    Private bLoading As Boolean = True
+    Private bIgnored As Boolean = True
+    Private bClick As Boolean = False
+    Private bSlideShow As Boolean = False
+    Private sWindDir As String
+    Private sSysDir As String
+    Private sRegDate As String
+    Private nCurMonth As Integer
+    Private nCurDayOfWeek As Integer
+    Private nCurDate As Integer
+    Private nNumDaysLeft As Integer
+    Private sSysTimeUp As String
+    Private sTime As String = "{0} days {1} hours {2} minutes {3} seconds"
+    Private sWinLastStartTime As String
+    Private sFontName As String
+    Private fFontSize As Single
+    Private bFontBold As Boolean
+    Private bFontItalic As Boolean
+    Private dtWP As Date = Now
+    Private lWCSeconds As Long
+    Private lWPInterval As Integer
+    Private bm As Bitmap
+    Private sBatFile As String
+    Private sFileName As String
+    Private sLine As String
+    Private arlCategoryList As New ArrayList
+    Private lWallpaperPointer As Integer
+    Private b64bit As Boolean = False
+    Private dtStartDate As Date = Now
+    Private nTicks As Double
+    Private nDays As Integer
+    Private nHours As Integer
+    Private nMin As Integer
+    Private nSec As Integer
+
     Private Function bSetMasterPassword(ByVal sPWD As String) As Boolean
         Dim x As Integer = 0
         Dim strReader As StreamReader
@@ -73,7 +116,7 @@ Partial Public Class Form1
         regVersion.Close()
     End Sub
 
-    Private Sub MenuItem27_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub MenuItem27_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuItem27.Click
         Dim objProc As New Process
         objProc.StartInfo.WindowStyle = ProcessWindowStyle.Hidden
         If sOS = "Microsoft Windows NT 6.0.6001 Service Pack 1" Then 'Windows Vista
@@ -85,13 +128,13 @@ Partial Public Class Form1
         objProc.Start()
     End Sub
 
-    Private Sub MenuItem29_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub MenuItem29_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuItem29.Click
         MenuItem29.Checked = Not MenuItem29.Checked
         hshAppSettings("Settings_UseTurboBrowser") = MenuItem29.Checked.ToString
         nfiExplorer.Text = CStr(IIf(MenuItem29.Checked, "Turbo Browser", "Windows Explorer"))
     End Sub
 
-    Private Sub lblSlideShowInterval_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub lblSlideShowInterval_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles lblSlideShowInterval.Click
 
     End Sub
 

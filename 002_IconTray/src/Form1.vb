@@ -70,6 +70,56 @@ Partial Public Class Form1
     Friend WithEvents btnClearCategories As System.Windows.Forms.Button
     Friend WithEvents chkAllowDuplicateWallpapers As System.Windows.Forms.CheckBox
     Friend WithEvents Panel2 As System.Windows.Forms.Panel
+    Friend WithEvents Panel1 As System.Windows.Forms.Panel
+    Friend WithEvents lblDayOfWeek As System.Windows.Forms.Label
+    Friend WithEvents lblDate As System.Windows.Forms.Label
+    Friend WithEvents lblMonth As System.Windows.Forms.Label
+    Friend WithEvents Label2 As System.Windows.Forms.Label
+    Friend WithEvents lblTrayICOColors As System.Windows.Forms.Label
+    Friend WithEvents lblSlideShowInterval As System.Windows.Forms.Label
+    Friend WithEvents lblImageProperties As System.Windows.Forms.Label
+    Friend WithEvents cboDay As System.Windows.Forms.ComboBox
+    Friend WithEvents cboDate As System.Windows.Forms.ComboBox
+    Friend WithEvents cboMonth As System.Windows.Forms.ComboBox
+    Friend WithEvents cboSlideShowInterval As System.Windows.Forms.ComboBox
+    Friend WithEvents cboTrayIconColors As System.Windows.Forms.ComboBox
+    Friend WithEvents cboPCType As System.Windows.Forms.ComboBox
+    Friend WithEvents cboResizeMode As System.Windows.Forms.ComboBox
+    Friend WithEvents MainMenu1 As System.Windows.Forms.MainMenu
+    Friend WithEvents MenuItem24 As System.Windows.Forms.MenuItem
+    Friend WithEvents MenuItem25 As System.Windows.Forms.MenuItem
+    Friend WithEvents MenuItem26 As System.Windows.Forms.MenuItem
+    Friend WithEvents MenuItem27 As System.Windows.Forms.MenuItem
+    Friend WithEvents MenuItem28 As System.Windows.Forms.MenuItem
+    Friend WithEvents mnuSecurity As System.Windows.Forms.MenuItem
+    Friend WithEvents mnuSetPassword As System.Windows.Forms.MenuItem
+    Friend WithEvents btnSlideShow As System.Windows.Forms.Button
+    Friend WithEvents btnDeleteFile As System.Windows.Forms.Button
+    Friend WithEvents Button3 As System.Windows.Forms.Button
+    Friend WithEvents chkPasswordRequired As System.Windows.Forms.CheckBox
+    Friend WithEvents TimerSlideShow As System.Windows.Forms.Timer
+    Friend WithEvents aTimerDateTime As System.Windows.Forms.Timer
+    Friend WithEvents StatusStrip1 As System.Windows.Forms.StatusStrip
+    Friend WithEvents ToolStripStatusLabel1 As System.Windows.Forms.ToolStripStatusLabel
+    Friend WithEvents nfiAccounts As System.Windows.Forms.NotifyIcon
+
+    'Required by the Windows Form Designer
+    Private components As System.ComponentModel.IContainer
+
+    Public Sub New()
+        MyBase.New()
+        InitializeComponent()
+        sOS = Environment.OSVersion.ToString
+        sAccountFile = Application.StartupPath & "\Accounts.dat"
+    End Sub
+
+    'Form overrides dispose to clean up the component list.
+    Protected Overrides Sub Dispose(ByVal disposing As Boolean)
+        If disposing AndAlso components IsNot Nothing Then
+            components.Dispose()
+        End If
+        MyBase.Dispose(disposing)
+    End Sub
 
 
 #End Region
