@@ -63,6 +63,7 @@ Partial Public Class Form1
             TRUECLOSED = True
             bWriteAcess = False
             Close()
+            Exit Sub
         End Try
         File.Delete(sTestFile)
 
@@ -81,6 +82,7 @@ Partial Public Class Form1
                         TRUECLOSED = True
                         bWriteAcess = False
                         Close()
+                        Exit Sub
                     ElseIf sValue = REGCODE Then
                         Call SaveRegFile()
                         bRegister = True
@@ -88,6 +90,7 @@ Partial Public Class Form1
                         TRUECLOSED = True
                         bWriteAcess = False
                         Close()
+                        Exit Sub
                     End If
                 Else
                     nNumDaysLeft = 30 - dtDiff.Days

@@ -8,7 +8,11 @@ Module Program
         Dim f As Form1
         Do
             f = New Form1
-            Application.Run(f)
+            Try
+                Application.Run(f)
+            Catch ex As NullReferenceException When f.IsDisposed
+                ' Mono fails to show a form that closed in its own Load, as at the end of the trial.
+            End Try
         Loop While f.bRestart
     End Sub
 End Module
