@@ -60,4 +60,114 @@ Public Class IconTrayTests
         Assert.Empty(Application.OpenForms)
         Assert.Equal("?", Registry.CurrentUser.OpenSubKey(TrialKey).GetValue("DR"))
     End Sub
+
+    <Fact>
+    Public Sub CloseBoxHidesToTheTrayAndExitSavesTheSettings()
+        If RunInProgramFolder() Then Return
+        Dim f As Form1 = Start()
+        f.Close()
+        Assert.False(f.Visible)
+        f.MenuItem21.PerformClick()
+        Assert.True(f.Visible)
+        f.Close()
+        [Call](f, "nfiMonth_MouseDown", f.nfiMonth, New MouseEventArgs(MouseButtons.Left, 1, 0, 0, 0))
+        Assert.True(f.Visible)
+
+        f.Left = 140
+        f.MenuItem2.PerformClick()
+        Assert.True(f.IsDisposed)
+        Assert.Equal("140", Settings()("Settings_WindowsLeft"))
+
+        Answer("OK")
+        f = Start()
+        Assert.Equal(140, f.Left)
+        f.Left = 160
+        f.MenuItem3.PerformClick()
+        Assert.True(f.IsDisposed)
+        Assert.Equal("160", Settings()("Settings_WindowsLeft"))
+    End Sub
+
+    <Fact>
+    Public Sub MonthIconTellsWhenWindowsLastStartedForWorkstationAndServer()
+        If RunInProgramFolder() Then Return
+        Dim f As Form1 = Start()
+        Dim sSince As String = File.ReadAllLines(Path.Combine(Application.StartupPath, "sysstat.txt"))(3).Substring(17)
+        Assert.Equal("Windows last started on " & sSince, f.nfiMonth.Text)
+
+        f.cboPCType.SelectedIndex = 1
+        Assert.True(f.IsDisposed And f.bRestart)
+        Answer("OK")
+        f = Start()
+        Assert.StartsWith("Server Statistics", File.ReadAllLines(Path.Combine(Application.StartupPath, "sysstat.txt"))(0))
+        Assert.Equal("Windows last started on " & sSince, f.nfiMonth.Text)
+    End Sub
+
+    <Fact>
+    Public Sub CalendarOpensFromTheFileAndTheTrayMenus()
+        If RunInProgramFolder() Then Return
+        Dim f As Form1 = Start()
+        Answer("Close")
+        f.MenuItem19.PerformClick()
+        Answer("Close")
+        f.MenuItem13.PerformClick()
+        Assert.Equal(2, Seen.Count)
+        Assert.All(Seen, Sub(s) Assert.StartsWith(New frmCalendar().Text & "|", s))
+    End Sub
+
+    <Fact>
+    Public Sub TimersStatusShowsAndHidesTheStatusStrip()
+        If RunInProgramFolder() Then Return
+        Dim f As Form1 = Start()
+        f.MenuItem24.PerformClick()
+        Assert.True(f.StatusStrip1.Visible)
+        Assert.StartsWith("[lWPInterval=3,600]", f.ToolStripStatusLabel1.Text)
+        f.MenuItem24.PerformClick()
+        Assert.False(f.StatusStrip1.Visible)
+    End Sub
+
+    <Fact>
+    Public Sub AMovedIconSwapsPlacesAndTheOrderIsKept()
+        If RunInProgramFolder() Then Return
+        Dim f As Form1 = Start()
+        f.cboMonth.SelectedIndex = 0
+        Assert.Equal("Center", f.cboDay.Text)
+        Assert.Equal("Right", f.cboDate.Text)
+        Assert.True(f.nfiMonth.Visible And f.nfiDayOfWeek.Visible And f.nfiDateOfMonth.Visible)
+        f.cboDate.SelectedIndex = 0
+        Assert.Equal("Right", f.cboMonth.Text)
+        f.MenuItem2.PerformClick()
+
+        Answer("OK")
+        f = Start()
+        Assert.Equal(New String() {"Right", "Center", "Left"}, {f.cboMonth.Text, f.cboDay.Text, f.cboDate.Text})
+    End Sub
+
+    <Fact>
+    Public Sub AnotherColourThemeIsSavedAndRestartsTheProgram()
+        If RunInProgramFolder() Then Return
+        Dim sIcons As String = Path.Combine(Application.StartupPath, "Icons")
+        Directory.CreateDirectory(Path.Combine(sIcons, "Blue"))
+        For Each sFile As String In Directory.GetFiles(Path.Combine(sIcons, "Default"))
+            File.Copy(sFile, Path.Combine(sIcons, "Blue", Path.GetFileName(sFile)))
+        Next
+        Dim f As Form1 = Start()
+        Dim nOther As Integer = 1 - f.cboTrayIconColors.SelectedIndex
+        f.cboTrayIconColors.SelectedIndex = nOther
+        Assert.True(f.IsDisposed And f.bRestart)
+
+        Answer("OK")
+        f = Start()
+        Assert.Equal(nOther, f.cboTrayIconColors.SelectedIndex)
+    End Sub
+
+    <Fact>
+    Public Sub ANewDayRedrawsTheIcons()
+        If RunInProgramFolder() Then Return
+        Dim f As Form1 = Start()
+        Dim oldIcon As Icon = f.nfiDateOfMonth.Icon
+        [Set](f, "nCurDate", 0)
+        [Call](f, "aTimerDateTime_Tick", f.aTimerDateTime, EventArgs.Empty)
+        Assert.Equal(Today.Day, [Get](Of Integer)(f, "nCurDate"))
+        Assert.NotSame(oldIcon, f.nfiDateOfMonth.Icon)
+    End Sub
 End Class
