@@ -290,8 +290,9 @@ Partial Public Class Form1
 
         If bSSCancel = True Then
             TimerSlideShow.Enabled = False
+            BlankScreen.Close()
             bSlideShow = True
-            lstWallPapers.SelectedIndex = lSSIndex
+            lstWallPapers.SelectedIndex = lSSIndex - 1
             bm.Dispose()
             bSlideShow = False
         Else

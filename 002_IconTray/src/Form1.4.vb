@@ -11,7 +11,7 @@ Partial Public Class Form1 : Inherits System.Windows.Forms.Form
     Private Sub SetWallpaper()
         ' An entry whose file no longer exists is skipped silently.
         If File.Exists(lstWallPapers.Items(lWallpaperPointer).ToString) Then
-            Dim sSetWallPaperEXE As String = sAppPath & "SetWallPaper.exe "
+            Dim sSetWallPaperEXE As String = sAppPath & "SetWallPaper.exe"
             ' The image path is quoted so a path with spaces reaches SetWallPaper.exe as one
             ' argument. The resize mode's ItemData follows as the second argument.
             Dim sArgs As String = """" & lstWallPapers.Items(lWallpaperPointer).ToString & """ " & cboResizeMode.Items(cboResizeMode.SelectedIndex).ItemData.ToString
@@ -42,7 +42,7 @@ Partial Public Class Form1 : Inherits System.Windows.Forms.Form
         hshAppSettings.item("Settings_WallPaperInterval") = cboWallpaperInterval.SelectedIndex
         ' The timer never ticks less often than once a minute. A 300000 ms interval still ticks
         ' every 60000 ms, while intervals under a minute are used as the tick rate directly.
-        If lWPInterval >= 60000 Then
+        If lWPInterval >= 60000 Or lWPInterval < 0 Then
             aTimerDateTime.Interval = 60000
         Else : aTimerDateTime.Interval = lWPInterval
         End If
@@ -63,7 +63,7 @@ Partial Public Class Form1 : Inherits System.Windows.Forms.Form
             Dim p As New ProcessStartInfo
             p.FileName = sEXE
             p.Arguments = sArg
-            p.WorkingDirectory = "c:\"
+            If Directory.Exists("c:\") Then p.WorkingDirectory = "c:\"
             Process.Start(p)
         Catch ex As Exception
             MessageBox.Show(ex.Message, "ERROR", MessageBoxButtons.OK, MessageBoxIcon.Stop)
@@ -80,19 +80,19 @@ Partial Public Class Form1 : Inherits System.Windows.Forms.Form
         Me.Close()
     End Sub
 
-    Private Sub MenuItem6_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuItem6.Click
+    Private Sub MenuItem6_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuItem6.Click, MenuItem5.Click
         About()
     End Sub
 
-    Private Sub MenuItem16_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuItem16.Click
+    Private Sub MenuItem16_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuItem16.Click, MenuItem10.Click
         EnterRegistrationID()
     End Sub
 
-    Private Sub MenuItem15_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuItem15.Click
+    Private Sub MenuItem15_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuItem15.Click, MenuItem9.Click
         LaunchWebBrowser("www.vendor.example/icontray.html")
     End Sub
 
-    Private Sub MenuItem14_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuItem14.Click
+    Private Sub MenuItem14_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuItem14.Click, MenuItem8.Click
         Contents()
     End Sub
 
@@ -206,7 +206,7 @@ Partial Public Class Form1 : Inherits System.Windows.Forms.Form
         ' This assumes a category is selected. With SelectedIndex at -1 the Items lookup throws.
         Dim r As Integer = MessageBox.Show("Are you sure you want to delete """ & lstCategories.Items(lstCategories.SelectedIndex) & Chr(34), "REMOVE WALLPAPER CATEGORY", MessageBoxButtons.YesNo, MessageBoxIcon.Exclamation)
         If r = DialogResult.Yes Then
-            Dim sFile As String = System.Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData) & "\" & lstCategories.Items(lstCategories.SelectedIndex) & ".dat"
+            Dim sFile As String = Application.StartupPath & "\" & lstCategories.Items(lstCategories.SelectedIndex) & ".dat"
             If b64bit Then sFile = sFile.Replace("Program Files", "Program Files (x86)")
             Try
                 ' File.Delete does not throw when the file is already absent, so a category with
@@ -235,7 +235,7 @@ Partial Public Class Form1 : Inherits System.Windows.Forms.Form
                 ' All files are deleted before any list is cleared. If one delete throws, the
                 ' lists stay as they were even though earlier files are already gone.
                 For I = 0 To lstCategories.Items.Count - 1
-                    sFile = System.Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData) & "\" & lstCategories.Items(I) & ".dat"
+                    sFile = Application.StartupPath & "\" & lstCategories.Items(I) & ".dat"
                     If b64bit Then sFile = sFile.Replace("Program Files", "Program Files (x86)")
                     File.Delete(sFile)
                 Next
@@ -378,6 +378,7 @@ Partial Public Class Form1 : Inherits System.Windows.Forms.Form
 
 
     Private Sub SlideShow()
+        If lSSIndex >= lstWallPapers.Items.Count Then lSSIndex = 0
         If File.Exists(lstWallPapers.Items(lSSIndex).ToString) Then
             bm = New Bitmap(lstWallPapers.Items(lSSIndex).ToString)
             DisplayImage = frmDisplayImage
@@ -390,7 +391,7 @@ Partial Public Class Form1 : Inherits System.Windows.Forms.Form
             ' creation time.
             sCreationTime = fi.LastWriteTime
 
-            DisplayImage.lblFileName.Text = lstWallPapers.Items(lSSIndex).Substring(lstWallPapers.Items(lSSIndex).LastIndexOf("\") + 1) & " [" & bm.Width.ToString & " x " & bm.Height.ToString & "] (" & sGetFileSize(lLength) & ") {" & sCreationTime & "} [" & Format(lSSIndex, "#,###") & " of " & Format(lstWallPapers.Items.Count, "#,###") & "]"
+            DisplayImage.lblFileName.Text = lstWallPapers.Items(lSSIndex).Substring(lstWallPapers.Items(lSSIndex).LastIndexOf("\") + 1) & " [" & bm.Width.ToString & " x " & bm.Height.ToString & "] (" & sGetFileSize(lLength) & ") {" & sCreationTime & "} [" & Format(lSSIndex + 1, "#,###") & " of " & Format(lstWallPapers.Items.Count, "#,###") & "]"
             DisplayImage.pctImage.SizeMode = PictureBoxSizeMode.Zoom
             DisplayImage.Size = SystemInformation.PrimaryMonitorSize
             DisplayImage.TopMost = True
@@ -458,7 +459,6 @@ Partial Public Class Form1 : Inherits System.Windows.Forms.Form
         Dim f As New frmSetPassword
         Dim sPassword As String = DECRYPT(sGetMasterPassword) 'none if not set...
         If Not sPassword = "none" Then
-            sPassword = DECRYPT(sLine)
             Dim f3 As New frmGetPasword
             f3.PASSWORD = "MASTER PASSWORD?"
             f3.ShowDialog()
@@ -496,9 +496,8 @@ Partial Public Class Form1 : Inherits System.Windows.Forms.Form
                 Select Case sTest
                     ' An empty result from the password dialog means it was cancelled.
                     Case Is = Nothing 'cancel
-                        chkPasswordRequired.Checked = True
                         bLoading = True
-                        Exit Sub
+                        chkPasswordRequired.Checked = True
                     Case Is = sPassword
                         ' "none" is the stored value meaning no master password, matching the
                         ' check at the top.

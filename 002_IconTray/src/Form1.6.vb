@@ -51,6 +51,7 @@ Partial Public Class Form1
         hshAppSettings("Settings_SelectedPath") = ""
         hshAppSettings("Settings_WallPaperPointer") = "0"
         SaveConfig()
+        If Not File.Exists(sAccountFile) Then bSetMasterPassword("none")
     End Sub
 
     ' A Left/Center/Right combo changed: the icon that held that place takes the old place of the
@@ -141,6 +142,93 @@ Partial Public Class Form1
         Catch ex As Exception
             MessageBox.Show(sURL, ex.Message, MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
+    End Sub
+
+    Private Sub btnSelectImages_Click(ByVal sender As Object, ByVal e As EventArgs) Handles btnSelectImages.Click
+        OpenFileDialog1.Filter = "Images (*.jpg;*.bmp;*.gif)|*.jpg;*.JPG;*.bmp;*.BMP;*.gif;*.GIF"
+        OpenFileDialog1.Title = "Add Wallpaper(s)"
+        If OpenFileDialog1.ShowDialog() <> DialogResult.OK Then Exit Sub
+        bClick = False
+        For Each sFile As String In OpenFileDialog1.FileNames
+            If chkAllowDuplicateWallpapers.Checked Or Not lstWallPapers.Items.Contains(sFile) Then lstWallPapers.Items.Add(sFile)
+        Next
+        bClick = True
+        UpdateImageList()
+        SaveWallpapers()
+    End Sub
+
+    ' Takes the selected wallpaper off the list; the file stays.
+    Private Sub btnRemoveImages_Click(ByVal sender As Object, ByVal e As EventArgs) Handles btnRemoveImages.Click
+        If lstWallPapers.SelectedIndex = -1 Then Exit Sub
+        bClick = False
+        lstWallPapers.Items.RemoveAt(lstWallPapers.SelectedIndex)
+        bClick = True
+        UpdateImageList()
+        SaveWallpapers()
+    End Sub
+
+    Private Sub btnClearWallpapersList_Click(ByVal sender As Object, ByVal e As EventArgs) Handles btnClearWallpapersList.Click
+        If MessageBox.Show("Are you sure you want to clear the wallpapers list?", "CLEAR WALLPAPERS LIST", MessageBoxButtons.YesNo, MessageBoxIcon.Exclamation) <> DialogResult.Yes Then Exit Sub
+        bClick = False
+        lstWallPapers.Items.Clear()
+        bClick = True
+        UpdateImageList()
+        SaveWallpapers()
+    End Sub
+
+    Private Sub btnFonts_Click(ByVal sender As Object, ByVal e As EventArgs) Handles btnFonts.Click
+        FontDialog1.Font = lstWallPapers.Font
+        If FontDialog1.ShowDialog() <> DialogResult.OK Then Exit Sub
+        sFontName = FontDialog1.Font.Name
+        fFontSize = FontDialog1.Font.Size
+        bFontBold = FontDialog1.Font.Bold
+        bFontItalic = FontDialog1.Font.Italic
+        hshAppSettings("Settings_FontName") = sFontName
+        hshAppSettings("Settings_FontSize") = fFontSize
+        hshAppSettings("Settings_FontBold") = bFontBold
+        hshAppSettings("Settings_FontItalic") = bFontItalic
+        SetFonts()
+    End Sub
+
+    ' The colour labels show the list's colours; a click chooses a new one.
+    Private Sub lblColor_Click(ByVal sender As Object, ByVal e As EventArgs) Handles lblBackColor.Click, lblForeColor.Click
+        Dim lblColor As Label = sender
+        ColorDialog1.Color = lblColor.BackColor
+        If ColorDialog1.ShowDialog() <> DialogResult.OK Then Exit Sub
+        lblColor.BackColor = ColorDialog1.Color
+        If lblColor Is lblBackColor Then
+            lstWallPapers.BackColor = ColorDialog1.Color
+            hshAppSettings("Settings_BackColor") = ColorDialog1.Color.ToArgb
+        Else
+            lstWallPapers.ForeColor = ColorDialog1.Color
+            hshAppSettings("Settings_ForeColor") = ColorDialog1.Color.ToArgb
+        End If
+    End Sub
+
+    ' The accounts window, behind the master password when one is required.
+    Private Sub nfiAccounts_MouseDown(ByVal sender As Object, ByVal e As MouseEventArgs) Handles nfiAccounts.MouseDown
+        If chkPasswordRequired.Checked Then
+            Dim f As New frmGetPasword
+            f.PASSWORD = "MASTER PASSWORD?"
+            f.ShowDialog()
+            If f.PASSWORD = vbNullString Then Exit Sub
+            If f.PASSWORD <> DECRYPT(sGetMasterPassword) Then
+                MessageBox.Show("Incorrect password!", "WARNING!")
+                Exit Sub
+            End If
+        End If
+        Dim fAccounts As New frmAccounts
+        fAccounts.Show()
+    End Sub
+
+    ' The date icon puts the PC into standby, as its tooltip says.
+    Private Sub nfiDateOfMonth_MouseDown(ByVal sender As Object, ByVal e As MouseEventArgs) Handles nfiDateOfMonth.MouseDown
+        If e.Button = MouseButtons.Left Then Application.SetSuspendState(PowerState.Suspend, False, False)
+    End Sub
+
+    ' The day-of-week icon shows the calendar.
+    Private Sub nfiDayOfWeek_MouseDown(ByVal sender As Object, ByVal e As MouseEventArgs) Handles nfiDayOfWeek.MouseDown
+        MenuItem13.PerformClick()
     End Sub
 
 End Class
