@@ -33,6 +33,7 @@ Public Module FormDriver
             .UseShellExecute = False, .RedirectStandardOutput = True, .RedirectStandardError = True, .WorkingDirectory = sFolder}
         psi.EnvironmentVariables("HOME") = sFolder
         psi.EnvironmentVariables("MONO_IOMAP") = "all"
+        psi.EnvironmentVariables("windir") = Path.GetFullPath(Path.Combine(sProgram, "../stubs"))
         psi.EnvironmentVariables(TestFolderVariable) = sFolder
         Using p As Process = Process.Start(psi)
             Dim sErrors = p.StandardError.ReadToEndAsync()
@@ -69,33 +70,57 @@ Public Module FormDriver
 
     ' Answers the modal windows that open next, one answer each in turn: the button to press
     ' ("OK", "Cancel", "Yes", ...), "Close" to close the window, or "=text" to type text into the
-    ' window's box (a file dialog's file name) and press its accept button.
+    ' window's boxes (a file dialog's file name; "=a|b" types a and b into two boxes) and press its
+    ' accept button.
     Public Sub Answer(ByVal ParamArray answers() As String)
         Dim queue As New Queue(Of String)(answers)
-        Dim known As New HashSet(Of Form)(Application.OpenForms.Cast(Of Form)())
+        Dim before As New HashSet(Of Form)(Application.OpenForms.Cast(Of Form)())
+        Dim answered As New Dictionary(Of Form, Date)
         Dim timer As New Timer With {.Interval = 100}
         AddHandler timer.Tick,
             Sub()
-                Dim dialog As Form = Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(f) f.Modal AndAlso f.Visible AndAlso Not known.Contains(f))
+                ' The innermost new modal window; one that stays open after its answer (a refused
+                ' entry) is answered again.
+                Dim dialog As Form = Application.OpenForms.Cast(Of Form)().LastOrDefault(Function(f) f.Modal AndAlso f.Visible AndAlso Not before.Contains(f) AndAlso
+                    (Not answered.ContainsKey(f) OrElse (Now - answered(f)).TotalMilliseconds > 500))
                 If dialog Is Nothing Then Return
-                known.Add(dialog)
+                answered(dialog) = Now
                 Dim text As FieldInfo = dialog.GetType().GetField("msgbox_text", Flags)
                 Seen.Add(dialog.Text & "|" & If(text IsNot Nothing, text.GetValue(dialog), String.Join("|", All(Of Label)(dialog).Select(Function(l) l.Text))))
                 Dim sAnswer As String = queue.Dequeue()
                 If queue.Count = 0 Then timer.Stop()
+                If sAnswer.StartsWith("=") Then
+                    Dim boxes As List(Of Control) = All(Of TextBox)(dialog).Cast(Of Control)().ToList()
+                    If boxes.Count = 0 Then boxes.Add(All(Of ComboBox)(dialog).First(Function(c) c.DropDownStyle = ComboBoxStyle.DropDown))
+                    Dim sTexts() As String = sAnswer.Substring(1).Split("|"c)
+                    For i As Integer = 0 To boxes.Count - 1
+                        boxes(i).Text = sTexts(Math.Min(i, sTexts.Length - 1))
+                    Next
+                    If dialog.AcceptButton IsNot Nothing Then
+                        dialog.BeginInvoke(New MethodInvoker(AddressOf dialog.AcceptButton.PerformClick))
+                        Return
+                    End If
+                    sAnswer = "OK"
+                End If
+                ' The answer runs after this tick, so a window that it opens is answered in turn.
                 If sAnswer = "Close" Then
-                    dialog.Close()
-                ElseIf sAnswer.StartsWith("=") Then
-                    Dim box As Control = All(Of TextBox)(dialog).FirstOrDefault()
-                    If box Is Nothing Then box = All(Of ComboBox)(dialog).First(Function(c) c.DropDownStyle = ComboBoxStyle.DropDown)
-                    box.Text = sAnswer.Substring(1)
-                    dialog.AcceptButton.PerformClick()
+                    dialog.BeginInvoke(New MethodInvoker(AddressOf dialog.Close))
                 Else
-                    All(Of Button)(dialog).First(Function(b) b.Text.Replace("&", "") = sAnswer).PerformClick()
+                    dialog.BeginInvoke(New MethodInvoker(AddressOf All(Of Button)(dialog).First(Function(b) b.Text.Replace("&", "") = sAnswer).PerformClick))
                 End If
             End Sub
         timer.Start()
     End Sub
+
+    ' Waits up to ten seconds for what another process brings about.
+    Public Function WaitFor(ByVal condition As Func(Of Boolean)) As Boolean
+        Dim watch As Stopwatch = Stopwatch.StartNew()
+        While Not condition() AndAlso watch.ElapsedMilliseconds < 10000
+            Application.DoEvents()
+            Threading.Thread.Sleep(100)
+        End While
+        Return condition()
+    End Function
 
     Public Iterator Function All(Of T As Control)(ByVal parent As Control) As IEnumerable(Of T)
         For Each c As Control In parent.Controls
