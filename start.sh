@@ -14,6 +14,8 @@ esac
 shift
 [ -f "bin/$exe" ] || dotnet build -v q || exit 1
 export PATH="$PWD/stubs:$PATH"
+# Mono's file dialogs open in the Desktop folder and refuse to work without one.
+mkdir -p "$HOME/Desktop"
 if [ -n "$iomap" ]; then export MONO_IOMAP=$iomap; else unset MONO_IOMAP; fi
 cd bin || exit 1
 if [ -z "$DISPLAY" ]; then

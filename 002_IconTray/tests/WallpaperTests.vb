@@ -155,4 +155,20 @@ Public Class WallpaperTests
         Assert.Equal(f.lblBackColor.BackColor, f.lstWallPapers.BackColor)
         Assert.Equal(f.FontDialog1.Font.Size, f.lstWallPapers.Font.Size)
     End Sub
+    <Fact>
+    Public Sub AddFolderImportsItsImagesWithoutDuplicates()
+        If RunInProgramFolder() Then Return
+        Dim sFolder As String = Directory.CreateDirectory(Path.Combine(Application.StartupPath, "pictures")).FullName
+        MakeImage("pictures/a.bmp", 20)
+        MakeImage("pictures/b.bmp", 20)
+        File.WriteAllText(Path.Combine(sFolder, "notes.txt"), "not an image")
+        Dim f As Form1 = StartWithCars()
+        hshAppSettings("Settings_SelectedPath") = sFolder
+        Answer("OK", "OK")
+        f.btnSelectFolder.PerformClick()
+        Answer("OK", "OK")
+        f.btnSelectFolder.PerformClick()
+        Assert.Equal("ADD ALL IMAGES FROM FOLDER|2 files imported to wallapers list.", Seen(2))
+        Assert.Equal(2, File.ReadAllLines(CategoryList("Cars")).Length)
+    End Sub
 End Class
