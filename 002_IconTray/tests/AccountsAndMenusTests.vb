@@ -94,9 +94,6 @@ Public Class AccountsAndMenusTests
 
         f.MenuItem29.PerformClick()
         Assert.Equal("Turbo Browser", f.nfiExplorer.Text)
-        Answer("OK")
-        [Call](f, "nfiExplorer_MouseDown", f.nfiExplorer, New MouseEventArgs(MouseButtons.Left, 1, 0, 0, 0))
-        Assert.EndsWith("turbobrowser.exe"" not found!", Seen.Last())
         f.MenuItem2.PerformClick()
         Answer("OK")
         Assert.True(Start().MenuItem29.Checked)

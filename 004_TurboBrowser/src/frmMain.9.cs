@@ -73,26 +73,6 @@ namespace TurboBrowser
             public int dwTimeout;
         }
        
-        //Replacement for SHFileOperation DLL Call
-        //shell32.dll
-        [StructLayout(LayoutKind.Sequential, CharSet = CharSet.Auto, Pack = 1)]
-        public struct SHFILEOPSTRUCT
-        {
-            public IntPtr hwnd;
-            /// <summary>
-            /// wFunc is marshalled as a 4-byte unsigned value, while fFlags stays 2 bytes to match
-            /// the native word-sized flags.
-            /// </summary>
-            [MarshalAs(UnmanagedType.U4)]
-            public int wFunc;
-            public string pFrom;
-            public string pTo;
-            public short fFlags;
-            [MarshalAs(UnmanagedType.Bool)]
-            public bool fAnyOperationsAborted;
-            public IntPtr hNameMappings;
-            public string lpszProgressTitle;
-        }
         public struct IconInfo
         {
             /// <summary>

@@ -1,0 +1,62 @@
+// Stand-ins for the Windows DLL functions TurboBrowser calls: shell32's SHGetFileInfo (a file's
+// icon), SHFileOperation (delete to the recycle bin: the freedesktop trash folder
+// ~/.local/share/Trash/files) and SHEmptyRecycleBin (empties it), user32's FlashWindowEx (the
+// task bar is the host's: nothing to flash) and a cursor made from a bitmap, and winmm's
+// mciSendStringA (the optical drive is a device: the command is recorded in stand-ins.log).
+using System;
+using System.Drawing;
+using System.IO;
+using System.Windows.Forms;
+
+namespace TurboBrowser
+{
+    public partial class frmMain
+    {
+        const uint SHGFI_ICON = 0x100;
+        const uint SHGFI_SMALLICON = 0x1;
+
+        static readonly string sTrashFolder = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData), "..", ".local", "share", "Trash", "files");
+
+        static IntPtr SHGetFileInfo(string pszPath, uint attr, ref SHFILEINFO psfi, uint cb, uint flags)
+        {
+            psfi.hIcon = Icon.ExtractAssociatedIcon(pszPath).Handle;
+            return (IntPtr)1;
+        }
+
+        static int SHFileOperation(ref SHFILEOPSTRUCT op)
+        {
+            string sFile = op.pFrom.TrimEnd('\0');
+            Directory.CreateDirectory(sTrashFolder);
+            string sTarget = Path.Combine(sTrashFolder, Path.GetFileName(sFile));
+            for (int i = 2; File.Exists(sTarget); i++)
+                sTarget = Path.Combine(sTrashFolder, Path.GetFileNameWithoutExtension(sFile) + "." + i + Path.GetExtension(sFile));
+            File.Move(sFile, sTarget);
+            return 0;
+        }
+
+        static uint SHEmptyRecycleBin(IntPtr hwnd, string root, RecycleFlags flags)
+        {
+            if (Directory.Exists(sTrashFolder))
+            {
+                Directory.Delete(sTrashFolder, true);
+            }
+            return 0;
+        }
+
+        static bool FlashWindowEx(ref FLASHWINFO f)
+        {
+            return true;
+        }
+
+        static Cursor CreateCursor(Bitmap bmp, int xHotSpot, int yHotSpot)
+        {
+            return new Cursor(bmp.GetHicon());
+        }
+
+        static int mciSendStringA(string sCommand, string sReturn, int nReturnLength, int hwndCallback)
+        {
+            File.AppendAllText("stand-ins.log", "mciSendString " + sCommand + Environment.NewLine);
+            return 0;
+        }
+    }
+}
