@@ -9,7 +9,8 @@ cd "$(dirname "$0")" || exit 1
 case "$1" in
   001*) exe=AccessToSDF.exe iomap= ;;
   002*) exe=IconTray.exe iomap=all; export windir="$PWD/stubs" ;;
-  *) echo "usage: $0 001_AccessToSDF|002_IconTray [arguments]" >&2; exit 2 ;;
+  004*) exe=turbobrowser.exe iomap=all ;;
+  *) echo "usage: $0 001_AccessToSDF|002_IconTray|004_TurboBrowser [arguments]" >&2; exit 2 ;;
 esac
 shift
 [ -f "bin/$exe" ] || dotnet build -v q || exit 1
