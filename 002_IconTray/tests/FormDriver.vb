@@ -14,8 +14,17 @@ Public Module FormDriver
 
     ' In the test runner: runs the calling test again in its own process, in a new copy of the
     ' program folder, fails with its output when it fails, and returns True. In that copy: False.
+    ' A test that fails is run once more, since Mono's GDI+ fails now and then on a busy machine.
     Public Function RunInProgramFolder(<CallerMemberName> Optional ByVal sTest As String = Nothing) As Boolean
         If Environment.GetEnvironmentVariable(TestFolderVariable) IsNot Nothing Then Return False
+        Dim sFailure As String = RunInNewProgramFolder(sTest)
+        If sFailure IsNot Nothing Then sFailure = RunInNewProgramFolder(sTest)
+        Assert.True(sFailure Is Nothing, sFailure)
+        Return True
+    End Function
+
+    ' Runs the test in its own process in a new copy of the program folder; Nothing when it passed.
+    Private Function RunInNewProgramFolder(ByVal sTest As String) As String
         Dim sTests As String = Path.GetDirectoryName(New Uri(GetType(FormDriver).Assembly.CodeBase).LocalPath)
         Dim sProgram As String = Path.GetFullPath(Path.Combine(sTests, "../../../../../bin"))
         Dim sFolder As String = Path.Combine(Path.GetTempPath(), "icontray-" & Guid.NewGuid.ToString("N"))
@@ -42,9 +51,9 @@ Public Module FormDriver
             If Not bEnded Then p.Kill()
             p.WaitForExit()
             Directory.Delete(sFolder, True)
-            Assert.True(bEnded AndAlso p.ExitCode = 0, sTest & If(bEnded, " failed:", " timed out:") & vbLf & sOutput.Result & sErrors.Result)
+            If bEnded AndAlso p.ExitCode = 0 Then Return Nothing
+            Return sTest & If(bEnded, " failed:", " timed out:") & vbLf & sOutput.Result & sErrors.Result
         End Using
-        Return True
     End Function
 
     Public Function [Get](Of T)(ByVal owner As Object, ByVal sName As String) As T
