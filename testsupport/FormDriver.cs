@@ -59,10 +59,11 @@ static class FormDriver
             {
                 Control box = (Control)All<TextBox>(dialog).FirstOrDefault() ?? All<ComboBox>(dialog).First(c => c.DropDownStyle == ComboBoxStyle.DropDown);
                 box.Text = answer.Substring(1);
-                dialog.AcceptButton.PerformClick();
+                dialog.BeginInvoke(new MethodInvoker(dialog.AcceptButton.PerformClick));
                 return;
             }
-            All<Button>(dialog).First(b => b.Text.Replace("&", "") == answer).PerformClick();
+            // The answer runs after this tick, so a window that it opens is answered in turn.
+            dialog.BeginInvoke(new MethodInvoker(All<Button>(dialog).First(b => b.Text.Replace("&", "") == answer).PerformClick));
         };
         timer.Start();
     }

@@ -1,0 +1,121 @@
+using System;
+using System.Collections;
+using System.IO;
+using System.Linq;
+using System.Runtime.CompilerServices;
+using System.Windows.Forms;
+using CD_Library;
+using TurboBrowser;
+using Xunit;
+using static FormDriver;
+
+public class TurboBrowserTests : IDisposable
+{
+    // The trial stamp: Mono gives the Windows system folder as an empty path, so it is /501bt.reg.
+    // Each test leaves it as it found it.
+    const string TrialFile = "/501bt.reg";
+    readonly byte[] trial = File.Exists(TrialFile) ? File.ReadAllBytes(TrialFile) : null;
+
+    public void Dispose()
+    {
+        if (trial != null) File.WriteAllBytes(TrialFile, trial);
+        else File.Delete(TrialFile);
+    }
+
+    static bool InProgramFolder([CallerMemberName] string test = null) => ProgramFolder.Run(new[] { "../../../../src/TurboBrowser.cfg" }, test);
+
+    static string Settings => Path.Combine(Application.StartupPath, "TurboBrowser.cfg");
+
+    // A folder in the program folder holding files of the given sizes, named a.txt, b.dat, c.txt, ...
+    static string MakeFolder(string name, params int[] sizes)
+    {
+        string folder = Directory.CreateDirectory(Path.Combine(Application.StartupPath, name)).FullName;
+        for (int i = 0; i < sizes.Length; i++)
+            File.WriteAllBytes(Path.Combine(folder, (char)('a' + i) + (i % 2 == 0 ? ".txt" : ".dat")), new byte[sizes[i]]);
+        return folder;
+    }
+
+    static frmMain Start(string upper, string lower)
+    {
+        var items = new Hashtable();
+        frmCDLIBMain.CFGFile_IO(Settings, items, "read");
+        items["Upper Pane Folder"] = upper;
+        items["Lower Pane Folder"] = lower;
+        frmCDLIBMain.CFGFile_IO(Settings, items, "write");
+        var form = new frmMain();
+        form.Show();
+        return form;
+    }
+
+    // The file names a grid lists, once the loads the program queued (BeginInvoke) have run.
+    static string[] Names(DataGridView grid)
+    {
+        Application.DoEvents();
+        return Enumerable.Range(0, grid.RowCount).Select(r => grid["File Name", r].Value.ToString()).ToArray();
+    }
+
+    [Fact]
+    public void StartStampsTheTrialAndListsTheSavedFoldersInBothPanes()
+    {
+        if (InProgramFolder()) return;
+        string upper = MakeFolder("upper", 10, 20, 30), lower = MakeFolder("lower", 5);
+        frmMain form = Start(upper, lower);
+
+        Assert.Equal("?", File.ReadAllLines(TrialFile)[1]);
+        Assert.Equal(upper, Get<ToolStripStatusLabel>(form, "toolStripStatusLabel1").Text);
+        Assert.Equal(new[] { "a.txt", "b.dat", "c.txt" }, Names(Get<DataGridView>(form, "dataGridView1")).OrderBy(n => n));
+        Assert.Equal(new[] { "a.txt" }, Names(Get<DataGridView>(form, "dataGridView2")));
+        Assert.Equal("/.", Get<TreeView>(form, "treeView1").Nodes[0].Text);
+    }
+
+    [Fact]
+    public void ExpandingAndSelectingAFolderListsItsFiles()
+    {
+        if (InProgramFolder()) return;
+        string upper = MakeFolder("upper", 10, 20), lower = MakeFolder("lower", 5);
+        frmMain form = Start(lower, lower);
+        TreeView tree = Get<TreeView>(form, "treeView1");
+        TreeNode node = tree.Nodes[0];
+        foreach (string part in upper.Split('/').Skip(1))
+        {
+            node.Expand();
+            node = node.Nodes.Cast<TreeNode>().Single(n => n.Text == part);
+        }
+        Call(form, "treeView1_NodeMouseClick", tree, new TreeNodeMouseClickEventArgs(node, MouseButtons.Left, 1, 0, 0));
+
+        Assert.Equal("/." + upper.Replace('/', '\\'), Get<ToolStripStatusLabel>(form, "toolStripStatusLabel1").Text);
+        Assert.Equal(2, Get<DataGridView>(form, "dataGridView1").RowCount);
+    }
+
+    [Fact]
+    public void AFileSpecFiltersTheListAndJoinsTheSeenSpecs()
+    {
+        if (InProgramFolder()) return;
+        string upper = MakeFolder("upper", 10, 20, 30);
+        frmMain form = Start(upper, upper);
+        ToolStripComboBox spec = Get<ToolStripComboBox>(form, "cboFileSpec1");
+        spec.Text = "*.txt";
+        Call(form, "cboFileSpec1_KeyDown", spec, new KeyEventArgs(Keys.Enter));
+
+        Assert.Equal(new[] { "a.txt", "c.txt" }, Names(Get<DataGridView>(form, "dataGridView1")).OrderBy(n => n));
+        Assert.Contains("*.txt", spec.Items.Cast<object>());
+    }
+
+    [Fact]
+    public void SortingBySizeBothWaysIsKeptAfterExit()
+    {
+        if (InProgramFolder()) return;
+        string upper = MakeFolder("upper", 30, 10, 20);
+        frmMain form = Start(upper, upper);
+        Get<ToolStripMenuItem>(form, "sizeToolStripMenuItem1").PerformClick();
+        Assert.Equal(new[] { "b.dat", "c.txt", "a.txt" }, Names(Get<DataGridView>(form, "dataGridView1")));
+        Get<ToolStripMenuItem>(form, "descendingToolStripMenuItem1").PerformClick();
+        Assert.Equal(new[] { "a.txt", "c.txt", "b.dat" }, Names(Get<DataGridView>(form, "dataGridView1")));
+
+        Get<ToolStripMenuItem>(form, "exitToolStripMenuItemExit").PerformClick();
+        Application.DoEvents();
+        var items = new Hashtable();
+        frmCDLIBMain.CFGFile_IO(Settings, items, "read");
+        Assert.Equal("1", items["Upper Folder Sort Method"]);
+    }
+}

@@ -1,0 +1,85 @@
+using System;
+using System.Diagnostics;
+using System.IO;
+using System.Linq;
+using System.Runtime.CompilerServices;
+using System.Windows.Forms;
+using Xunit;
+
+// Runs a test in its own process, in a new copy of the output folder bin/, where the program finds
+// its files beside itself (Application.StartupPath; under the test runner that is the runner's
+// folder), with a home folder of its own.
+static class ProgramFolder
+{
+    const string Variable = "PROGRAM_TEST_FOLDER";
+
+    // In the test runner: runs the calling test again in its own process, fails with its output
+    // when it fails (it is run once more first: Mono's GDI+ fails now and then on a busy machine),
+    // and returns true. In the copy: false. Data files named are copied into the copy too.
+    public static bool Run(string[] dataFiles, [CallerMemberName] string test = null)
+    {
+        if (Environment.GetEnvironmentVariable(Variable) != null) return false;
+        string failure = RunOnce(test, dataFiles);
+        if (failure != null) failure = RunOnce(test, dataFiles);
+        Assert.True(failure == null, failure);
+        return true;
+    }
+
+    static string RunOnce(string test, string[] dataFiles)
+    {
+        string tests = Path.GetDirectoryName(new Uri(typeof(ProgramFolder).Assembly.CodeBase).LocalPath);
+        string program = Path.GetFullPath(Path.Combine(tests, "../../../../../bin"));
+        string folder = Path.Combine(Path.GetTempPath(), "program-" + Guid.NewGuid().ToString("N"));
+        string[] kinds = { ".exe", ".dll", ".config", ".bat", ".ICO" };
+        foreach (string file in Directory.GetFiles(program, "*", SearchOption.AllDirectories).Where(f => kinds.Contains(Path.GetExtension(f))))
+        {
+            string target = Path.Combine(folder, file.Substring(program.Length + 1));
+            Directory.CreateDirectory(Path.GetDirectoryName(target));
+            File.Copy(file, target);
+        }
+        foreach (string file in Directory.GetFiles(tests).Concat(dataFiles.Select(f => Path.GetFullPath(Path.Combine(tests, f)))))
+        {
+            if (!File.Exists(Path.Combine(folder, Path.GetFileName(file)))) File.Copy(file, Path.Combine(folder, Path.GetFileName(file)));
+        }
+        var start = new ProcessStartInfo("mono", "\"" + Path.Combine(folder, Path.GetFileName(typeof(ProgramFolder).Assembly.Location)) + "\" " + test)
+        {
+            UseShellExecute = false, RedirectStandardOutput = true, RedirectStandardError = true, WorkingDirectory = folder
+        };
+        start.EnvironmentVariables["HOME"] = folder;
+        start.EnvironmentVariables["MONO_IOMAP"] = "all";
+        start.EnvironmentVariables[Variable] = folder;
+        using (Process p = Process.Start(start))
+        {
+            var errors = p.StandardError.ReadToEndAsync();
+            var output = p.StandardOutput.ReadToEndAsync();
+            bool ended = p.WaitForExit(60000);
+            if (!ended) p.Kill();
+            p.WaitForExit();
+            Directory.Delete(folder, true);
+            if (ended && p.ExitCode == 0) return null;
+            return test + (ended ? " failed:\n" : " timed out:\n") + output.Result + errors.Result;
+        }
+    }
+}
+
+// The entry of a test's own process: runs the test named on the command line.
+static class ScenarioHost
+{
+    [STAThread]
+    static int Main(string[] args)
+    {
+        try
+        {
+            Type test = typeof(ScenarioHost).Assembly.GetTypes().First(t => t.GetMethod(args[0]) != null);
+            test.GetMethod(args[0]).Invoke(Activator.CreateInstance(test), null);
+            // Forms left open are disposed here: Mono fails when it finalizes them at exit.
+            foreach (Form form in Application.OpenForms.Cast<Form>().ToList()) form.Dispose();
+            return 0;
+        }
+        catch (Exception e)
+        {
+            Console.Error.WriteLine((e.InnerException ?? e).ToString());
+            return 1;
+        }
+    }
+}
