@@ -630,7 +630,7 @@ namespace TurboBrowser
             switch (dataGridView1.Columns[e.ColumnIndex].Name)
             {
                 case "":
-                    e.Value = f.MyIcon.ToBitmap(); break;
+                    e.Value = f.MyIcon?.ToBitmap(); break;
                 case "File Name":
                     e.Value = f.FileName; break;
                 case "Size":
@@ -659,7 +659,7 @@ namespace TurboBrowser
             switch (dataGridView2.Columns[e.ColumnIndex].Name)
             {
                 case "":
-                    e.Value = f.MyIcon.ToBitmap(); break;
+                    e.Value = f.MyIcon?.ToBitmap(); break;
                 case "File Name":
                     e.Value = f.FileName; break;
                 case "Size":

@@ -118,4 +118,61 @@ public class TurboBrowserTests : IDisposable
         frmCDLIBMain.CFGFile_IO(Settings, items, "read");
         Assert.Equal("1", items["Upper Folder Sort Method"]);
     }
+
+    [Fact]
+    public void APaneFollowsFilesMadeInItsFolderAndRefreshRebuildsTheTree()
+    {
+        if (InProgramFolder()) return;
+        string upper = MakeFolder("upper", 10, 20);
+        frmMain form = Start(upper, upper);
+        DataGridView grid = Get<DataGridView>(form, "dataGridView1");
+        Assert.Equal(2, Names(grid).Length);
+
+        File.WriteAllText(Path.Combine(upper, "new.txt"), "new");
+        Assert.True(WaitFor(() => Names(grid).Contains("new.txt")));
+
+        TreeView tree = Get<TreeView>(form, "treeView1");
+        tree.Nodes[0].Expand();
+        Get<ToolStripMenuItem>(form, "toolStripMenuItem33").PerformClick();
+        Assert.Equal("/.", tree.Nodes[0].Text);
+    }
+
+    [Fact]
+    public void OptionsSplitPaneSizesInBytesAndTurboThreshold()
+    {
+        if (InProgramFolder()) return;
+        string upper = MakeFolder("upper", 3000, 20, 30);
+        frmMain form = Start(upper, upper);
+        DataGridView grid = Get<DataGridView>(form, "dataGridView1");
+        Assert.Equal("2.93 KB", grid["Size", Array.IndexOf(Names(grid), "a.txt")].Value);
+
+        Get<ToolStripMenuItem>(form, "showFileSizeInBytesToolStripMenuItem").PerformClick();
+        Assert.Equal("3000", grid["Size", Array.IndexOf(Names(grid), "a.txt")].Value);
+
+        ToolStripTextBox threshold = Get<ToolStripTextBox>(form, "toolStripTextBox1");
+        threshold.Text = "2";
+        Call(form, "toolStripTextBox1_KeyDown", threshold, new KeyEventArgs(Keys.Enter));
+        Get<ToolStripMenuItem>(form, "toolStripMenuItem78").PerformClick();
+        Assert.Contains(Path.Combine(upper, "a.txt"), Names(grid));
+
+        Get<ToolStripMenuItem>(form, "offToolStripMenuItem").PerformClick();
+        Assert.False(Get<SplitContainer>(form, "splitContainer3").Visible);
+    }
+
+    [Fact]
+    public void ADriveMountedOrRemovedRebuildsBothTrees()
+    {
+        if (InProgramFolder()) return;
+        string upper = MakeFolder("upper", 10);
+        frmMain form = Start(upper, upper);
+        TreeView tree = Get<TreeView>(form, "treeView1");
+        TreeNode before = tree.Nodes[0];
+
+        var detector = Get<Dolinay.DriveDetector>(form, "driveDetector");
+        var arrived = Get<Dolinay.DriveDetectorEventHandler>(detector, "DeviceArrived");
+        arrived(detector, new Dolinay.DriveDetectorEventArgs { Drive = "/media/usb" });
+
+        Assert.NotSame(before, tree.Nodes[0]);
+        Assert.Equal("/.", Get<TreeView>(form, "treeView2").Nodes[0].Text);
+    }
 }
