@@ -45,7 +45,8 @@ static class ProgramFolder
         {
             UseShellExecute = false, RedirectStandardOutput = true, RedirectStandardError = true, WorkingDirectory = folder
         };
-        start.EnvironmentVariables["HOME"] = folder;
+        // The home folder is made first, so the folders Mono makes in it shift no folder the test makes.
+        start.EnvironmentVariables["HOME"] = Directory.CreateDirectory(Path.Combine(folder, "home")).FullName;
         start.EnvironmentVariables["MONO_IOMAP"] = "all";
         start.EnvironmentVariables[Variable] = folder;
         using (Process p = Process.Start(start))

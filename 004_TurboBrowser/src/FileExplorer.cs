@@ -16,9 +16,10 @@ namespace TurboBrowser
         {
             foreach (DriveInfo drive in DriveInfo.GetDrives().Where(d => d.IsReady && (d.DriveType == DriveType.Fixed || d.DriveType == DriveType.Removable || d.DriveType == DriveType.CDRom || d.DriveType == DriveType.Network)))
             {
-                // The root folder is named "/." so that the "<parent>\<child>" paths built from
-                // the tree stay folders here: "/\home" would read as a network path.
-                treeView.Nodes.Add(NewNode(drive.Name == "/" ? "/." : drive.Name, drive.RootDirectory.FullName));
+                // The root folder is named "/.\", shaped like "C:\", so that the
+                // "<parent>\<child>" paths built from the tree stay folders here: "/\home"
+                // would read as a network path.
+                treeView.Nodes.Add(NewNode(drive.Name == "/" ? "/.\\" : drive.Name, drive.RootDirectory.FullName));
             }
         }
 

@@ -65,7 +65,7 @@ public class TurboBrowserTests : IDisposable
         Assert.Equal(upper, Get<ToolStripStatusLabel>(form, "toolStripStatusLabel1").Text);
         Assert.Equal(new[] { "a.txt", "b.dat", "c.txt" }, Names(Get<DataGridView>(form, "dataGridView1")).OrderBy(n => n));
         Assert.Equal(new[] { "a.txt" }, Names(Get<DataGridView>(form, "dataGridView2")));
-        Assert.Equal("/.", Get<TreeView>(form, "treeView1").Nodes[0].Text);
+        Assert.Equal("/.\\", Get<TreeView>(form, "treeView1").Nodes[0].Text);
     }
 
     [Fact]
@@ -83,7 +83,7 @@ public class TurboBrowserTests : IDisposable
         }
         Call(form, "treeView1_NodeMouseClick", tree, new TreeNodeMouseClickEventArgs(node, MouseButtons.Left, 1, 0, 0));
 
-        Assert.Equal("/." + upper.Replace('/', '\\'), Get<ToolStripStatusLabel>(form, "toolStripStatusLabel1").Text);
+        Assert.Equal("/.\\" + upper.Replace('/', '\\'), Get<ToolStripStatusLabel>(form, "toolStripStatusLabel1").Text);
         Assert.Equal(2, Get<DataGridView>(form, "dataGridView1").RowCount);
     }
 
@@ -134,7 +134,7 @@ public class TurboBrowserTests : IDisposable
         TreeView tree = Get<TreeView>(form, "treeView1");
         tree.Nodes[0].Expand();
         Get<ToolStripMenuItem>(form, "toolStripMenuItem33").PerformClick();
-        Assert.Equal("/.", tree.Nodes[0].Text);
+        Assert.Equal("/.\\", tree.Nodes[0].Text);
     }
 
     [Fact]
@@ -173,6 +173,31 @@ public class TurboBrowserTests : IDisposable
         arrived(detector, new Dolinay.DriveDetectorEventArgs { Drive = "/media/usb" });
 
         Assert.NotSame(before, tree.Nodes[0]);
-        Assert.Equal("/.", Get<TreeView>(form, "treeView2").Nodes[0].Text);
+        Assert.Equal("/.\\", Get<TreeView>(form, "treeView2").Nodes[0].Text);
+    }
+
+    [Fact]
+    public void ExitSavesTheFolderAndTheNextStartReopensItInTheTree()
+    {
+        if (InProgramFolder()) return;
+        string upper = MakeFolder("upper", 10, 20), lower = MakeFolder("lower", 5);
+        frmMain form = Start(lower, lower);
+        TreeView tree = Get<TreeView>(form, "treeView1");
+        TreeNode node = tree.Nodes[0];
+        foreach (string part in upper.Split('/').Skip(1))
+        {
+            node.Expand();
+            node = node.Nodes.Cast<TreeNode>().Single(n => n.Text == part);
+        }
+        Call(form, "treeView1_NodeMouseClick", tree, new TreeNodeMouseClickEventArgs(node, MouseButtons.Left, 1, 0, 0));
+        Get<ToolStripMenuItem>(form, "exitToolStripMenuItemExit").PerformClick();
+        Application.DoEvents();
+
+        form = new frmMain();
+        form.Show();
+        Application.DoEvents();
+        Assert.EndsWith(upper.Replace('/', '\\'), Get<ToolStripStatusLabel>(form, "toolStripStatusLabel1").Text);
+        Assert.True(Get<TreeView>(form, "treeView1").SelectedNode.Parent.IsExpanded);
+        Assert.Equal(2, Names(Get<DataGridView>(form, "dataGridView1")).Length);
     }
 }
