@@ -47,6 +47,19 @@ public class TurboBrowserTests : IDisposable
         return form;
     }
 
+    // Expands the upper tree down to the folder and clicks it.
+    static void SelectInUpperTree(frmMain form, string folder)
+    {
+        TreeView tree = Get<TreeView>(form, "treeView1");
+        TreeNode node = tree.Nodes[0];
+        foreach (string part in folder.Split('/').Skip(1))
+        {
+            node.Expand();
+            node = node.Nodes.Cast<TreeNode>().Single(n => n.Text == part);
+        }
+        Call(form, "treeView1_NodeMouseClick", tree, new TreeNodeMouseClickEventArgs(node, MouseButtons.Left, 1, 0, 0));
+    }
+
     // The file names a grid lists, once the loads the program queued (BeginInvoke) have run.
     static string[] Names(DataGridView grid)
     {
@@ -74,14 +87,7 @@ public class TurboBrowserTests : IDisposable
         if (InProgramFolder()) return;
         string upper = MakeFolder("upper", 10, 20), lower = MakeFolder("lower", 5);
         frmMain form = Start(lower, lower);
-        TreeView tree = Get<TreeView>(form, "treeView1");
-        TreeNode node = tree.Nodes[0];
-        foreach (string part in upper.Split('/').Skip(1))
-        {
-            node.Expand();
-            node = node.Nodes.Cast<TreeNode>().Single(n => n.Text == part);
-        }
-        Call(form, "treeView1_NodeMouseClick", tree, new TreeNodeMouseClickEventArgs(node, MouseButtons.Left, 1, 0, 0));
+        SelectInUpperTree(form, upper);
 
         Assert.Equal("/.\\" + upper.Replace('/', '\\'), Get<ToolStripStatusLabel>(form, "toolStripStatusLabel1").Text);
         Assert.Equal(2, Get<DataGridView>(form, "dataGridView1").RowCount);
@@ -182,14 +188,7 @@ public class TurboBrowserTests : IDisposable
         if (InProgramFolder()) return;
         string upper = MakeFolder("upper", 10, 20), lower = MakeFolder("lower", 5);
         frmMain form = Start(lower, lower);
-        TreeView tree = Get<TreeView>(form, "treeView1");
-        TreeNode node = tree.Nodes[0];
-        foreach (string part in upper.Split('/').Skip(1))
-        {
-            node.Expand();
-            node = node.Nodes.Cast<TreeNode>().Single(n => n.Text == part);
-        }
-        Call(form, "treeView1_NodeMouseClick", tree, new TreeNodeMouseClickEventArgs(node, MouseButtons.Left, 1, 0, 0));
+        SelectInUpperTree(form, upper);
         Get<ToolStripMenuItem>(form, "exitToolStripMenuItemExit").PerformClick();
         Application.DoEvents();
 
