@@ -40,8 +40,8 @@ static class FormDriver
     public static readonly List<string> Seen = new List<string>();
 
     // Answers the modal windows that open next, one answer each in turn: an answer names the
-    // button to press ("OK", "Cancel", "Yes", ...), or "=text" to type text into the window's box
-    // (a file dialog's file name) and press its accept button (OK, Open, Save).
+    // button to press ("OK", "Cancel", "Yes", ...), "Close" closes the window, and "=text" types
+    // text into the window's box (a file dialog's file name) and presses its accept button.
     public static void Answer(params string[] answers)
     {
         Queue<string> queue = new Queue<string>(answers);
@@ -63,7 +63,10 @@ static class FormDriver
                 return;
             }
             // The answer runs after this tick, so a window that it opens is answered in turn.
-            dialog.BeginInvoke(new MethodInvoker(All<Button>(dialog).First(b => b.Text.Replace("&", "") == answer).PerformClick));
+            if (answer == "Close")
+                dialog.BeginInvoke(new MethodInvoker(dialog.Close));
+            else
+                dialog.BeginInvoke(new MethodInvoker(All<Button>(dialog).First(b => b.Text.Replace("&", "") == answer).PerformClick));
         };
         timer.Start();
     }

@@ -35,12 +35,13 @@ public class TurboBrowserTests : IDisposable
         return folder;
     }
 
-    static frmMain Start(string upper, string lower)
+    static frmMain Start(string upper, string lower, params string[] settings)
     {
         var items = new Hashtable();
         frmCDLIBMain.CFGFile_IO(Settings, items, "read");
         items["Upper Pane Folder"] = upper;
         items["Lower Pane Folder"] = lower;
+        for (int i = 0; i < settings.Length; i += 2) items[settings[i]] = settings[i + 1];
         frmCDLIBMain.CFGFile_IO(Settings, items, "write");
         var form = new frmMain();
         form.Show();
@@ -48,7 +49,7 @@ public class TurboBrowserTests : IDisposable
     }
 
     // Expands the upper tree down to the folder and clicks it.
-    static void SelectInUpperTree(frmMain form, string folder)
+    static TreeNode SelectInUpperTree(frmMain form, string folder)
     {
         TreeView tree = Get<TreeView>(form, "treeView1");
         TreeNode node = tree.Nodes[0];
@@ -58,6 +59,7 @@ public class TurboBrowserTests : IDisposable
             node = node.Nodes.Cast<TreeNode>().Single(n => n.Text == part);
         }
         Call(form, "treeView1_NodeMouseClick", tree, new TreeNodeMouseClickEventArgs(node, MouseButtons.Left, 1, 0, 0));
+        return node;
     }
 
     // The file names a grid lists, once the loads the program queued (BeginInvoke) have run.
@@ -198,5 +200,45 @@ public class TurboBrowserTests : IDisposable
         Assert.EndsWith(upper.Replace('/', '\\'), Get<ToolStripStatusLabel>(form, "toolStripStatusLabel1").Text);
         Assert.True(Get<TreeView>(form, "treeView1").SelectedNode.Parent.IsExpanded);
         Assert.Equal(2, Names(Get<DataGridView>(form, "dataGridView1")).Length);
+    }
+
+    [Fact]
+    public void FilesShownInTheTreeOpenAndFoldersShowTheirPathAsTooltip()
+    {
+        if (InProgramFolder()) return;
+        string upper = MakeFolder("upper", 10);
+        string script = Path.Combine(upper, "run.sh");
+        File.WriteAllText(script, "#!/bin/sh\necho ran > \"" + upper + "/ran.txt\"\n");
+        System.Diagnostics.Process.Start("chmod", "+x \"" + script + "\"").WaitForExit();
+        frmMain form = Start(upper, upper, "Show Files In Tree View", "True");
+        TreeNode folder = SelectInUpperTree(form, upper);
+        TreeView tree = Get<TreeView>(form, "treeView1");
+
+        Call(form, "treeView1_MouseMove", tree, new MouseEventArgs(MouseButtons.None, 0, folder.Bounds.X + 2, folder.Bounds.Y + 2, 0));
+        Assert.Equal(folder.Tag.ToString(), Get<ToolTip>(form, "toolTip1").GetToolTip(tree));
+
+        folder.Expand();
+        TreeNode file = folder.Nodes.Cast<TreeNode>().Single(n => n.Text == "run.sh");
+        Assert.Equal("File", file.Tag);
+        Call(form, "treeView1_NodeMouseClick", tree, new TreeNodeMouseClickEventArgs(file, MouseButtons.Left, 1, 0, 0));
+        Assert.True(WaitFor(() => File.Exists(Path.Combine(upper, "ran.txt"))));
+    }
+
+    [Fact]
+    public void PaneColoursComeFromTheSettingsAndAChosenOneIsKept()
+    {
+        if (InProgramFolder()) return;
+        string upper = MakeFolder("upper", 10);
+        string red = System.Drawing.Color.Red.ToArgb().ToString();
+        frmMain form = Start(upper, upper, "Upper Pane Background Color", red);
+        Assert.Equal(System.Drawing.Color.Red.ToArgb(), Get<DataGridView>(form, "dataGridView1").DefaultCellStyle.BackColor.ToArgb());
+        Assert.Equal(System.Drawing.Color.Red.ToArgb(), Get<TreeView>(form, "treeView1").BackColor.ToArgb());
+
+        Answer("OK");
+        Get<ToolStripMenuItem>(form, "upperPaneBackgroundColorToolStripMenuItem").PerformClick();
+        Get<ToolStripMenuItem>(form, "exitToolStripMenuItemExit").PerformClick();
+        var items = new Hashtable();
+        frmCDLIBMain.CFGFile_IO(Settings, items, "read");
+        Assert.Equal(red, items["Upper Pane Background Color"]);
     }
 }
