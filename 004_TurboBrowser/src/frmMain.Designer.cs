@@ -657,6 +657,8 @@ namespace TurboBrowser
             this.Controls.Add(this.toolStrip1);
             this.Controls.Add(this.menuStrip1);
             this.MainMenuStrip = this.menuStrip1;
+            // A frame of the form itself shows around the panes, so the form gets painted (frmMain_Paint).
+            this.Padding = new System.Windows.Forms.Padding(2);
             this.ClientSize = new System.Drawing.Size(800, 600);
             this.Text = "Turbo Browser";
             this.CloseDrive.Click += this.CloseDrive_Click;

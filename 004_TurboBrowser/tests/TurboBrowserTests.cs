@@ -185,12 +185,14 @@ public class TurboBrowserTests : IDisposable
     }
 
     [Fact]
-    public void ExitSavesTheFolderAndTheNextStartReopensItInTheTree()
+    public void ExitSavesTheFolderAndLayoutAndTheNextStartReopensThem()
     {
         if (InProgramFolder()) return;
         string upper = MakeFolder("upper", 10, 20), lower = MakeFolder("lower", 5);
         frmMain form = Start(lower, lower);
         SelectInUpperTree(form, upper);
+        Application.DoEvents();
+        Get<SplitContainer>(form, "splitContainer2").SplitterDistance = 250;
         Get<ToolStripMenuItem>(form, "exitToolStripMenuItemExit").PerformClick();
         Application.DoEvents();
 
@@ -199,6 +201,7 @@ public class TurboBrowserTests : IDisposable
         Application.DoEvents();
         Assert.EndsWith(upper.Replace('/', '\\'), Get<ToolStripStatusLabel>(form, "toolStripStatusLabel1").Text);
         Assert.True(Get<TreeView>(form, "treeView1").SelectedNode.Parent.IsExpanded);
+        Assert.Equal(250, Get<SplitContainer>(form, "splitContainer2").SplitterDistance);
         Assert.Equal(2, Names(Get<DataGridView>(form, "dataGridView1")).Length);
     }
 
