@@ -47,6 +47,8 @@ static class ProgramFolder
         };
         // The home folder is made first, so the folders Mono makes in it shift no folder the test makes.
         start.EnvironmentVariables["HOME"] = Directory.CreateDirectory(Path.Combine(folder, "home")).FullName;
+        // Mono's file dialogs open in the Desktop folder and refuse to work without one.
+        Directory.CreateDirectory(Path.Combine(folder, "home", "Desktop"));
         start.EnvironmentVariables["MONO_IOMAP"] = "all";
         start.EnvironmentVariables[Variable] = folder;
         using (Process p = Process.Start(start))

@@ -40,6 +40,8 @@ Public Module FormDriver
         Next
         Dim psi As New ProcessStartInfo("mono", """" & Path.Combine(sFolder, "IconTray.Tests.exe") & """ " & sTest) With {
             .UseShellExecute = False, .RedirectStandardOutput = True, .RedirectStandardError = True, .WorkingDirectory = sFolder}
+        ' Mono's file dialogs open in the Desktop folder and refuse to work without one.
+        Directory.CreateDirectory(Path.Combine(sFolder, "Desktop"))
         psi.EnvironmentVariables("HOME") = sFolder
         psi.EnvironmentVariables("MONO_IOMAP") = "all"
         psi.EnvironmentVariables("windir") = Path.GetFullPath(Path.Combine(sProgram, "../stubs"))

@@ -29,6 +29,20 @@ Public Class WallpaperTests
         Return f
     End Function
 
+    ' modGeneral's slide-show windows and settings, reached only in the test's own process: the
+    ' test runner itself has no use for the module, which makes a window when it starts.
+    Private Shared Function Slide() As frmDisplayImage
+        Return DisplayImage
+    End Function
+
+    Private Shared Function Blank() As frmBlankScreen
+        Return BlankScreen
+    End Function
+
+    Private Shared Sub SetSetting(ByVal sKey As String, ByVal value As Object)
+        hshAppSettings(sKey) = value
+    End Sub
+
     Private Shared Function CategoryList(ByVal sCategory As String) As String
         Return Path.Combine(Application.StartupPath, sCategory & ".dat")
     End Function
@@ -127,15 +141,15 @@ Public Class WallpaperTests
         f.cboSlideShowInterval.SelectedIndex = 1
         f.btnSlideShow.PerformClick()
         Assert.Equal(5000, f.TimerSlideShow.Interval)
-        Assert.EndsWith("[1 of 2]", DisplayImage.lblFileName.Text)
-        Assert.True(BlankScreen.Visible)
+        Assert.EndsWith("[1 of 2]", Slide().lblFileName.Text)
+        Assert.True(Blank().Visible)
 
         [Call](f, "TimerSlideShow_Tick", f.TimerSlideShow, EventArgs.Empty)
-        Assert.EndsWith("[2 of 2]", DisplayImage.lblFileName.Text)
-        [Call](DisplayImage, "frmDisplayImage_Click", DisplayImage.pctImage, EventArgs.Empty)
+        Assert.EndsWith("[2 of 2]", Slide().lblFileName.Text)
+        [Call](Slide(), "frmDisplayImage_Click", Slide().pctImage, EventArgs.Empty)
         [Call](f, "TimerSlideShow_Tick", f.TimerSlideShow, EventArgs.Empty)
         Assert.False(f.TimerSlideShow.Enabled)
-        Assert.False(BlankScreen.Visible)
+        Assert.False(Blank().Visible)
         Assert.Equal(1, f.lstWallPapers.SelectedIndex)
     End Sub
 
@@ -163,7 +177,7 @@ Public Class WallpaperTests
         MakeImage("pictures/b.bmp", 20)
         File.WriteAllText(Path.Combine(sFolder, "notes.txt"), "not an image")
         Dim f As Form1 = StartWithCars()
-        hshAppSettings("Settings_SelectedPath") = sFolder
+        SetSetting("Settings_SelectedPath", sFolder)
         Answer("OK", "OK")
         f.btnSelectFolder.PerformClick()
         Answer("OK", "OK")
