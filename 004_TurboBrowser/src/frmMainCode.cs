@@ -297,7 +297,6 @@ namespace TurboBrowser {
 			string sResult = null;
 
 			System.IO.FileInfo f = new System.IO.FileInfo(sFn);
-			FileSecurity fSec = f.GetAccessControl();
 			CFileInfo cFile = new CFileInfo(sFn);
             sResult = "Creation Date: " + f.CreationTime.ToString() + "\r";
             sResult += "Last Modified: " + sGetLastWriteTime(sFn) + "\r";
@@ -321,10 +320,10 @@ namespace TurboBrowser {
 				sResult += "Image VerticalResolution: " + oImg.VerticalResolution.ToString() + "\r";
 				oImg.Dispose();
 			}
-			// A failed owner lookup, for example an unmapped SID, is ignored so the other details
-			// still show.
+			// A failed owner lookup, for example an unmapped SID or a file system without access
+			// control lists, is ignored so the other details still show.
 			try {
-				IdentityReference idRef = fSec.GetOwner(typeof(System.Security.Principal.NTAccount));
+				IdentityReference idRef = f.GetAccessControl().GetOwner(typeof(System.Security.Principal.NTAccount));
 				sResult += "Identity Reference: " + idRef.Value.ToString() + "\r";
 			}
 			catch {}

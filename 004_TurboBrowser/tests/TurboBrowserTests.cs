@@ -244,4 +244,24 @@ public class TurboBrowserTests : IDisposable
         frmCDLIBMain.CFGFile_IO(Settings, items, "read");
         Assert.Equal(red, items["Upper Pane Background Color"]);
     }
+
+    [Fact]
+    public void CopyToTheLowerPaneAsksBeforeReplacingAFile()
+    {
+        if (InProgramFolder()) return;
+        string upper = MakeFolder("upper", 10, 20), lower = MakeFolder("lower", 5);
+        frmMain form = Start(upper, lower);
+        DataGridView grid = Get<DataGridView>(form, "dataGridView1");
+        Names(grid);
+        grid.SelectAll();
+        Answer("No");
+        Get<ToolStripMenuItem>(form, "copyToLowerFolderToolStripMenuItem").PerformClick();
+        Assert.StartsWith("Turbo Browser|The lower folder already contains a file named \"a.txt\"", Seen.Single());
+        Assert.Equal(5, new FileInfo(Path.Combine(lower, "a.txt")).Length);
+        Assert.Equal(20, new FileInfo(Path.Combine(lower, "b.dat")).Length);
+
+        Answer("Yes to All");
+        Get<ToolStripMenuItem>(form, "copyToLowerFolderToolStripMenuItem").PerformClick();
+        Assert.Equal(10, new FileInfo(Path.Combine(lower, "a.txt")).Length);
+    }
 }
