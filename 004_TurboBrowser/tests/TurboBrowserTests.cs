@@ -264,4 +264,43 @@ public class TurboBrowserTests : IDisposable
         Get<ToolStripMenuItem>(form, "copyToLowerFolderToolStripMenuItem").PerformClick();
         Assert.Equal(10, new FileInfo(Path.Combine(lower, "a.txt")).Length);
     }
+
+    static void SelectOnly(DataGridView grid, params string[] names)
+    {
+        string[] all = Names(grid);
+        grid.ClearSelection();
+        foreach (string name in names) grid.Rows[Array.IndexOf(all, name)].Selected = true;
+    }
+
+    [Fact]
+    public void DeletedFilesGoToTheTrashUnlessReadOnlyAndDeclinedAndEmptyingClearsIt()
+    {
+        if (InProgramFolder()) return;
+        string upper = MakeFolder("upper", 10, 20, 30);
+        File.SetAttributes(Path.Combine(upper, "b.dat"), FileAttributes.ReadOnly);
+        frmMain form = Start(upper, upper);
+        DataGridView grid = Get<DataGridView>(form, "dataGridView1");
+        SelectOnly(grid, "a.txt", "b.dat");
+        Answer("No");
+        Get<ToolStripMenuItem>(form, "deleteToolStripMenuItem").PerformClick();
+
+        string trash = Path.Combine(Environment.GetEnvironmentVariable("HOME"), ".local/share/Trash/files");
+        Assert.Equal(new[] { "a.txt" }, Directory.GetFiles(trash).Select(Path.GetFileName));
+        Assert.Equal(new[] { "b.dat", "c.txt" }, Directory.GetFiles(upper).Select(Path.GetFileName).OrderBy(n => n));
+        Assert.StartsWith("Turbo Browser|\"b.dat\" is read-only.", Seen.Single());
+
+        Get<ToolStripButton>(form, "toolStripButton1").PerformClick();
+        Assert.False(Directory.Exists(trash));
+    }
+
+    [Fact]
+    public void DuplicateMakesACopyBesideTheFile()
+    {
+        if (InProgramFolder()) return;
+        string upper = MakeFolder("upper", 10, 20);
+        frmMain form = Start(upper, upper);
+        SelectOnly(Get<DataGridView>(form, "dataGridView1"), "b.dat");
+        Get<ToolStripMenuItem>(form, "toolStripMenuItem69").PerformClick();
+        Assert.Equal(20, new FileInfo(Path.Combine(upper, "Copy of b.dat")).Length);
+    }
 }
