@@ -303,4 +303,28 @@ public class TurboBrowserTests : IDisposable
         Get<ToolStripMenuItem>(form, "toolStripMenuItem69").PerformClick();
         Assert.Equal(20, new FileInfo(Path.Combine(upper, "Copy of b.dat")).Length);
     }
+
+    [Fact]
+    public void NewFileRenameAndAttributesInAPane()
+    {
+        if (InProgramFolder()) return;
+        string upper = MakeFolder("upper", 10);
+        frmMain form = Start(upper, upper);
+        DataGridView grid = Get<DataGridView>(form, "dataGridView1");
+
+        Answer("=notes.txt");
+        Get<ToolStripMenuItem>(form, "toolStripMenuItem27").PerformClick();
+        Assert.True(File.Exists(Path.Combine(upper, "notes.txt")));
+
+        SelectOnly(grid, "a.txt");
+        Answer("=renamed.txt");
+        Get<ToolStripMenuItem>(form, "toolStripMenuItem16").PerformClick();
+        Assert.Equal(new[] { "notes.txt", "renamed.txt" }, Directory.GetFiles(upper).Select(Path.GetFileName).OrderBy(n => n));
+
+        SelectOnly(grid, "renamed.txt");
+        Answer("OK");
+        Get<ToolStripMenuItem>(form, "propertiesToolStripMenuItem").PerformClick();
+        Assert.StartsWith("renamed.txt|", Seen.Last());
+        Assert.Contains("Size: 10 bytes", Seen.Last());
+    }
 }
