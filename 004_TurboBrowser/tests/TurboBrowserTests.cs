@@ -327,4 +327,17 @@ public class TurboBrowserTests : IDisposable
         Assert.StartsWith("renamed.txt|", Seen.Last());
         Assert.Contains("Size: 10 bytes", Seen.Last());
     }
+
+    [Fact]
+    public void RemoveFolderDeletesItWithEverythingInIt()
+    {
+        if (InProgramFolder()) return;
+        string upper = MakeFolder("upper", 10);
+        string inner = MakeFolder("upper/inner", 20);
+        frmMain form = Start(upper, upper);
+        SelectInUpperTree(form, inner);
+        Get<ToolStripMenuItem>(form, "removeCurrentFolderIncludingAllSubFoldersToolStripMenuItem").PerformClick();
+        Assert.False(Directory.Exists(inner));
+        Assert.True(File.Exists(Path.Combine(upper, "a.txt")));
+    }
 }
