@@ -45,7 +45,8 @@ static class FormDriver
     public static void Answer(params string[] answers)
     {
         Queue<string> queue = new Queue<string>(answers);
-        HashSet<Form> known = new HashSet<Form>(Application.OpenForms.Cast<Form>());
+        // Windows open now are not ours to answer; a hidden one (a dialog shown again) is.
+        HashSet<Form> known = new HashSet<Form>(Application.OpenForms.Cast<Form>().Where(f => f.Visible));
         Timer timer = new Timer { Interval = 100 };
         timer.Tick += delegate
         {

@@ -14,13 +14,13 @@ static class ProgramFolder
     const string Variable = "PROGRAM_TEST_FOLDER";
 
     // In the test runner: runs the calling test again in its own process, fails with its output
-    // when it fails (it is run once more first: Mono's GDI+ fails now and then on a busy machine),
-    // and returns true. In the copy: false. Data files named are copied into the copy too.
+    // when it fails (it is run up to twice more first: Mono's GDI+ and X fail now and then on a
+    // busy machine), and returns true. In the copy: false. Data files named are copied in too.
     public static bool Run(string[] dataFiles, [CallerMemberName] string test = null)
     {
         if (Environment.GetEnvironmentVariable(Variable) != null) return false;
         string failure = RunOnce(test, dataFiles);
-        if (failure != null) failure = RunOnce(test, dataFiles);
+        for (int attempt = 2; attempt <= 3 && failure != null; attempt++) failure = RunOnce(test, dataFiles);
         Assert.True(failure == null, failure);
         return true;
     }

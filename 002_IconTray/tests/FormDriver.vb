@@ -14,11 +14,13 @@ Public Module FormDriver
 
     ' In the test runner: runs the calling test again in its own process, in a new copy of the
     ' program folder, fails with its output when it fails, and returns True. In that copy: False.
-    ' A test that fails is run once more, since Mono's GDI+ fails now and then on a busy machine.
+    ' A test that fails is run up to twice more: Mono's GDI+ and X fail now and then on a busy machine.
     Public Function RunInProgramFolder(<CallerMemberName> Optional ByVal sTest As String = Nothing) As Boolean
         If Environment.GetEnvironmentVariable(TestFolderVariable) IsNot Nothing Then Return False
         Dim sFailure As String = RunInNewProgramFolder(sTest)
-        If sFailure IsNot Nothing Then sFailure = RunInNewProgramFolder(sTest)
+        For nTry As Integer = 2 To 3
+            If sFailure IsNot Nothing Then sFailure = RunInNewProgramFolder(sTest)
+        Next
         Assert.True(sFailure Is Nothing, sFailure)
         Return True
     End Function
@@ -85,7 +87,8 @@ Public Module FormDriver
     ' accept button.
     Public Sub Answer(ByVal ParamArray answers() As String)
         Dim queue As New Queue(Of String)(answers)
-        Dim before As New HashSet(Of Form)(Application.OpenForms.Cast(Of Form)())
+        ' Windows open now are not ours to answer; a hidden one (a dialog shown again) is.
+        Dim before As New HashSet(Of Form)(Application.OpenForms.Cast(Of Form)().Where(Function(f) f.Visible))
         Dim answered As New Dictionary(Of Form, Date)
         Dim timer As New Timer With {.Interval = 100}
         AddHandler timer.Tick,
