@@ -50,24 +50,30 @@ static class FormDriver
         Timer timer = new Timer { Interval = 100 };
         timer.Tick += delegate
         {
-            Form dialog = Application.OpenForms.Cast<Form>().FirstOrDefault(f => f.Modal && f.Visible && !known.Contains(f));
-            if (dialog == null) return;
+            // Only the window on top is answered, and only by an answer that fits it (a box to
+            // type in, a button of that name): until then it waits, as a window it opens may be
+            // the one meant.
+            Form dialog = Application.OpenForms.Cast<Form>().LastOrDefault(f => f.Modal && f.Visible);
+            if (dialog == null || known.Contains(dialog)) return;
+            string answer = queue.Peek();
+            Control target = answer.StartsWith("=")
+                ? (Control)All<TextBox>(dialog).FirstOrDefault() ?? All<ComboBox>(dialog).FirstOrDefault(c => c.DropDownStyle == ComboBoxStyle.DropDown)
+                : All<Button>(dialog).FirstOrDefault(b => b.Text.Replace("&", "") == answer);
+            if (target == null && answer != "Close") return;
             known.Add(dialog);
             Seen.Add(dialog.Text + "|" + MessageOf(dialog));
-            string answer = queue.Dequeue();
+            queue.Dequeue();
             if (queue.Count == 0) timer.Stop();
-            if (answer.StartsWith("="))
-            {
-                Control box = (Control)All<TextBox>(dialog).FirstOrDefault() ?? All<ComboBox>(dialog).First(c => c.DropDownStyle == ComboBoxStyle.DropDown);
-                box.Text = answer.Substring(1);
-                dialog.BeginInvoke(new MethodInvoker(dialog.AcceptButton.PerformClick));
-                return;
-            }
             // The answer runs after this tick, so a window that it opens is answered in turn.
             if (answer == "Close")
                 dialog.BeginInvoke(new MethodInvoker(dialog.Close));
+            else if (answer.StartsWith("="))
+            {
+                target.Text = answer.Substring(1);
+                dialog.BeginInvoke(new MethodInvoker(dialog.AcceptButton.PerformClick));
+            }
             else
-                dialog.BeginInvoke(new MethodInvoker(All<Button>(dialog).First(b => b.Text.Replace("&", "") == answer).PerformClick));
+                dialog.BeginInvoke(new MethodInvoker(((Button)target).PerformClick));
         };
         timer.Start();
     }

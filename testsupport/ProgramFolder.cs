@@ -30,7 +30,7 @@ static class ProgramFolder
         string tests = Path.GetDirectoryName(new Uri(typeof(ProgramFolder).Assembly.CodeBase).LocalPath);
         string program = Path.GetFullPath(Path.Combine(tests, "../../../../../bin"));
         string folder = Path.Combine(Path.GetTempPath(), "program-" + Guid.NewGuid().ToString("N"));
-        string[] kinds = { ".exe", ".dll", ".config", ".bat", ".ICO" };
+        string[] kinds = { ".exe", ".dll", ".config", ".bat", ".ICO", ".EXE" };
         foreach (string file in Directory.GetFiles(program, "*", SearchOption.AllDirectories).Where(f => kinds.Contains(Path.GetExtension(f))))
         {
             string target = Path.Combine(folder, file.Substring(program.Length + 1));

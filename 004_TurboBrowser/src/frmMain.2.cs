@@ -198,7 +198,8 @@ namespace TurboBrowser {
             UPFontStyle = (System.Drawing.FontStyle)tconverter.ConvertFromString(sUPFontstyle);
             dataGridView1.Font = new System.Drawing.Font(sUPFontName, fUPFontSize, UPFontStyle, GraphicsUnit.Point);
             dataGridView1.ColumnHeadersDefaultCellStyle.ForeColor = Color.FromArgb(System.Convert.ToInt32(sUPCHFontColor));
-            dataGridView1.ColumnHeadersDefaultCellStyle.Font = new System.Drawing.Font(sUPFontName, fUPFontSize, UPFontStyle, GraphicsUnit.Point);
+            UPCHFontStyle = (System.Drawing.FontStyle)tconverter.ConvertFromString(sUPCHFontstyle);
+            dataGridView1.ColumnHeadersDefaultCellStyle.Font = new System.Drawing.Font(sUPCHFontName, fUPCHFontSize, UPCHFontStyle, GraphicsUnit.Point);
             treeView1.Font = dataGridView1.Font;
             treeView1.ForeColor = dataGridView1.DefaultCellStyle.ForeColor;
             treeView1.BackColor = dataGridView1.DefaultCellStyle.BackColor;
@@ -234,7 +235,8 @@ namespace TurboBrowser {
             LPFontStyle = (System.Drawing.FontStyle)tconverter.ConvertFromString(sLPFontstyle);
             dataGridView2.Font = new System.Drawing.Font(sLPFontName, fLPFontSize, LPFontStyle, GraphicsUnit.Point);
             dataGridView2.ColumnHeadersDefaultCellStyle.ForeColor = Color.FromArgb(System.Convert.ToInt32(sLPCHFontColor));
-            dataGridView2.ColumnHeadersDefaultCellStyle.Font = new System.Drawing.Font(sLPFontName, fLPFontSize, LPFontStyle, GraphicsUnit.Point);
+            LPCHFontStyle = (System.Drawing.FontStyle)tconverter.ConvertFromString(sLPCHFontstyle);
+            dataGridView2.ColumnHeadersDefaultCellStyle.Font = new System.Drawing.Font(sLPCHFontName, fLPCHFontSize, LPCHFontStyle, GraphicsUnit.Point);
             treeView2.Font = dataGridView2.Font;
             treeView2.ForeColor = dataGridView2.DefaultCellStyle.ForeColor;
             treeView2.BackColor = dataGridView2.DefaultCellStyle.BackColor;

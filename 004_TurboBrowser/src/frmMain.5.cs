@@ -648,10 +648,10 @@ namespace TurboBrowser
 
                     FileInfo fi = new FileInfo(sSource);
 
-                    // When this item is checked, the new name gets a dash between date and time
+                    // Unless "No Dash" is checked, the new name gets a dash between date and time
                     // (yyyyMMdd-HHmmss); otherwise the 14 digits run together. HH is the 24-hour
                     // clock, so 9:05:07 PM gives 210507.
-                    if (noDashBetweenYYYYMMDDAndHHMMSSToolStripMenuItem.Checked)
+                    if (!noDashBetweenYYYYMMDDAndHHMMSSToolStripMenuItem.Checked)
                     {
                         if (renameFilesUsingDateTimeLastAccessedToolStripMenuItem.Checked)
                             sFileNameNoExt = fi.LastAccessTime.ToString("yyyyMMdd-HHmmss"); // add dash
@@ -742,7 +742,7 @@ namespace TurboBrowser
 
                     FileInfo fi = new FileInfo(sSource);
 
-                    if (noDashBetweenYYYYMMDDAndHHMMSSToolStripMenuItem.Checked)
+                    if (!noDashBetweenYYYYMMDDAndHHMMSSToolStripMenuItem.Checked)
                     {
                         if (renameFilesUsingDateTimeLastAccessedToolStripMenuItem.Checked)
                             sFileNameNoExt = fi.LastAccessTime.ToString("yyyyMMdd-HHmmss");
@@ -980,6 +980,7 @@ namespace TurboBrowser
             string sDestination = null;
             string sNameNEXT = null;
             bool bYesToAll = false;
+            bNoDelete = false;
 
             Stopwatch stopWatch = new Stopwatch();
             stopWatch.Reset();

@@ -348,7 +348,8 @@ namespace TurboBrowser
             openFileDialog1.RestoreDirectory = true;
             if (openFileDialog1.ShowDialog() == DialogResult.OK)
             {
-                sa = openFileDialog1.FileName;
+                // The code below splits the path at backslashes, as Windows gives it.
+                sa = openFileDialog1.FileName.Replace(Path.DirectorySeparatorChar, '\\');
             }
             else
             {
@@ -401,7 +402,8 @@ namespace TurboBrowser
             openFileDialog1.RestoreDirectory = true;
             if (openFileDialog1.ShowDialog() == DialogResult.OK)
             {
-                sa = openFileDialog1.FileName;
+                // The code below splits the path at backslashes, as Windows gives it.
+                sa = openFileDialog1.FileName.Replace(Path.DirectorySeparatorChar, '\\');
             }
             else
             {
@@ -727,7 +729,7 @@ namespace TurboBrowser
 
         private void toolStripMenuItem40_Click(object sender, EventArgs e)
         {
-            colorDialog1.Color = System.Drawing.Color.FromArgb(Convert.ToInt32(sUPBackColor));
+            colorDialog1.Color = System.Drawing.Color.FromArgb(Convert.ToInt32(sUPGridLineColor));
             colorDialog1.ShowDialog();
             //Change upper pane grid line color
             dataGridView1.GridColor = colorDialog1.Color;
@@ -738,7 +740,7 @@ namespace TurboBrowser
 
         private void toolStripMenuItem41_Click(object sender, EventArgs e)
         {
-            colorDialog1.Color = System.Drawing.Color.FromArgb(Convert.ToInt32(sLPBackColor));
+            colorDialog1.Color = System.Drawing.Color.FromArgb(Convert.ToInt32(sLPGridLineColor));
             colorDialog1.ShowDialog();
             //Change lower pane grid line color
             dataGridView2.GridColor = colorDialog1.Color;
@@ -884,13 +886,19 @@ namespace TurboBrowser
             // The copy must finish before DeleteUpperFolder removes the source, so these two calls
             // must stay in this order.
             CopyUpperFolderToLower(true);
-            DeleteUpperFolder();
+            if (!bNoDelete)
+            {
+                DeleteUpperFolder();
+            }
         }
 
         private void toolStripMenuItem49_Click(object sender, EventArgs e)
         {
             CopyLowerFolderToUpper(true);
-            DeleteLowerFolder();
+            if (!bNoDelete)
+            {
+                DeleteLowerFolder();
+            }
         }
 
         private void toolStripButton3_Click(object sender, EventArgs e)

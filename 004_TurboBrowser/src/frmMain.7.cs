@@ -985,6 +985,7 @@ namespace TurboBrowser
             // After loading, this equals the number of lines already in the file, so the new
             // bookmark gets the next index (3 existing lines give index 3).
             int nBookmarkIndex = 0;
+            arlBokmarks.Clear();
 
             // Load bookmark entries
             if (File.Exists(bookmarkFile))
@@ -1013,6 +1014,7 @@ namespace TurboBrowser
             if (!arlBokmarks.Contains(sBookmark))
             {
                 arlBokmarks.Add(sBookmark);
+                Directory.CreateDirectory(Application.StartupPath + "\\Bookmarks");
 
                 using (FileStream newCfgfs = new FileStream(bookmarkFile, FileMode.Create))
                 {
@@ -1020,7 +1022,7 @@ namespace TurboBrowser
 
                     foreach (string item in arlBokmarks)
                     {
-                        sw.WriteLine(nBookmarkIndex.ToString() + "|" + item);
+                        sw.WriteLine(arlBokmarks.IndexOf(item).ToString() + "|" + item);
                     }
 
                     sw.Flush();

@@ -5,7 +5,8 @@ namespace TurboBrowser
 {
     public partial class frmMain
     {
-        private const string REGCODE = "REGISTRATION_CODE_PLACEHOLDER";
+        // The registration code is not among the sources: no code is accepted.
+        private const string REGCODE = null;
 
         private bool bCancel, bDisableFolderMonitoring, bEnableFolderDragDrop, bNoDelete, bOnce1, bOnce2, bRecursiveCall, bRegister, bShift, bShowElapsedTime, bShowFileSizeInBytes;
         private int nCurrentRow1, nCurrentRow2, nCurrentColumn1, nCurrentColumn2, nCurrentLevel1, nCurrentLevel2, nNumDaysLeft, nNumFiles, nNumFolders;

@@ -741,6 +741,8 @@ namespace TurboBrowser
             // Yes copies with overwrite on and No with it off. Cancel skips the copy but still
             // restores the title and cursor.
             DialogResult dlgRes = MessageBox.Show("Overwrite read-only files?", "WARNING!", MessageBoxButtons.YesNoCancel, MessageBoxIcon.Question);
+            // A cancelled or failed copy sets bNoDelete, so a folder move keeps its source.
+            bNoDelete = true;
             if (dlgRes != DialogResult.Cancel)
             {
                 try
@@ -751,12 +753,12 @@ namespace TurboBrowser
 
                     if (dlgRes == DialogResult.Yes)
                     {
-                        this.CopyDirectory(toolStripStatusLabel1.Text, sTargetFolder, true, bRecursive);
+                        bNoDelete = !this.CopyDirectory(toolStripStatusLabel1.Text, sTargetFolder, true, bRecursive);
                     }
 
                     if (dlgRes == DialogResult.No)
                     {
-                        this.CopyDirectory(toolStripStatusLabel1.Text, sTargetFolder, false, bRecursive);
+                        bNoDelete = !this.CopyDirectory(toolStripStatusLabel1.Text, sTargetFolder, false, bRecursive);
                     }
 
                     Flash(1);
@@ -910,6 +912,8 @@ namespace TurboBrowser
             }
 
             DialogResult dlgRes = MessageBox.Show("Overwrite read-only files?", "WARNING!", MessageBoxButtons.YesNoCancel, MessageBoxIcon.Question);
+            // A cancelled or failed copy sets bNoDelete, so a folder move keeps its source.
+            bNoDelete = true;
             if (dlgRes != DialogResult.Cancel)
             {
                 // since MS.VB.DIRECTORY.COPYDIRECTORY copies all subfolders as well,
@@ -918,12 +922,12 @@ namespace TurboBrowser
 
                 if (dlgRes == DialogResult.Yes)
                 {
-                    this.CopyDirectory(toolStripStatusLabel2.Text, sTargetFolder, true, bRecursive);
+                    bNoDelete = !this.CopyDirectory(toolStripStatusLabel2.Text, sTargetFolder, true, bRecursive);
                 }
 
                 if (dlgRes == DialogResult.No)
                 {
-                    this.CopyDirectory(toolStripStatusLabel2.Text, sTargetFolder, false, bRecursive);
+                    bNoDelete = !this.CopyDirectory(toolStripStatusLabel2.Text, sTargetFolder, false, bRecursive);
                 }
 
                 try

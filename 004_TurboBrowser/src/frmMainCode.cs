@@ -39,6 +39,7 @@ namespace TurboBrowser {
 			string sDestination = null;
 			string sFileNameTemp = null;
 			bool bYesToAll = false;
+			bNoDelete = false;
             System.Diagnostics.Stopwatch sw = new System.Diagnostics.Stopwatch();
 
             sw.Reset();
@@ -399,7 +400,7 @@ namespace TurboBrowser {
 					System.IO.FileInfo fi = new System.IO.FileInfo(sFn);
 					frmDisplayImage frmX = new frmDisplayImage();
 					try {
-						Bitmap imgX = new Bitmap(sFn);
+						Bitmap imgX = new Bitmap(fi.FullName);
 						frmX.pictureBox1.Image = imgX;
 						frmX.label1.Text = sFn + " [" + imgX.Width.ToString() + " x " + imgX.Height.ToString() + "] (" + sGetFileSize(fi.Length) + ") {" + fi.CreationTime.ToShortDateString() + "}"; //with dimensions
 						frmX.pictureBox1.SizeMode = System.Windows.Forms.PictureBoxSizeMode.CenterImage;
@@ -575,7 +576,7 @@ namespace TurboBrowser {
 			// held deletes it.
 			if (nQuadrantNum == 4) { //copy from 2 to 1
 				CopyLowerFolderToUpper(true);
-				if (this.bShift) {
+				if (this.bShift && !bNoDelete) {
 					DeleteLowerFolder();
 				}
 			}
@@ -589,7 +590,7 @@ namespace TurboBrowser {
 			}
 			if (nQuadrantNum == 1) {
 				CopyUpperFolderToLower(true);
-				if (this.bShift) {
+				if (this.bShift && !bNoDelete) {
 					DeleteUpperFolder();
 				}
 			}
@@ -598,7 +599,7 @@ namespace TurboBrowser {
 		private void treeView1_DragDrop(object sender, System.Windows.Forms.DragEventArgs e) {
 			if (nQuadrantNum == 4) {
 				CopyLowerFolderToUpper(true);
-				if (this.bShift) {
+				if (this.bShift && !bNoDelete) {
 					DeleteLowerFolder();
 				}
 			}
@@ -606,7 +607,7 @@ namespace TurboBrowser {
 		private void treeView2_DragDrop(object sender, System.Windows.Forms.DragEventArgs e) {
 			if (nQuadrantNum == 1) {
 				CopyUpperFolderToLower(true);
-				if (this.bShift) {
+				if (this.bShift && !bNoDelete) {
 					DeleteUpperFolder();
 				}
 			}

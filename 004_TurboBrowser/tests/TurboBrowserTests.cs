@@ -291,6 +291,9 @@ public class TurboBrowserTests : IDisposable
 
         Get<ToolStripButton>(form, "toolStripButton1").PerformClick();
         Assert.False(Directory.Exists(trash));
+        Get<ToolStripButton>(form, "toolStripButton2").PerformClick();
+        Assert.True(WaitFor(() => File.Exists("stand-ins.log")));
+        Assert.Equal("Recyclebin.bat " + trash, File.ReadAllText("stand-ins.log").Trim());
     }
 
     [Fact]
@@ -322,10 +325,17 @@ public class TurboBrowserTests : IDisposable
         Assert.Equal(new[] { "notes.txt", "renamed.txt" }, Directory.GetFiles(upper).Select(Path.GetFileName).OrderBy(n => n));
 
         SelectOnly(grid, "renamed.txt");
-        Answer("OK");
+        string shown = null;
+        WhenShown<frmFileAttributes>(dialog =>
+        {
+            shown = dialog.Text + "|" + dialog.lblFileInfo.Text;
+            dialog.chkReadOnly.Checked = true;
+            dialog.AcceptButton.PerformClick();
+        });
         Get<ToolStripMenuItem>(form, "propertiesToolStripMenuItem").PerformClick();
-        Assert.StartsWith("renamed.txt|", Seen.Last());
-        Assert.Contains("Size: 10 bytes", Seen.Last());
+        Assert.StartsWith("renamed.txt|", shown);
+        Assert.Contains("Size: 10 bytes", shown);
+        Assert.True(new FileInfo(Path.Combine(upper, "renamed.txt")).IsReadOnly);
     }
 
     [Fact]
@@ -339,5 +349,415 @@ public class TurboBrowserTests : IDisposable
         Get<ToolStripMenuItem>(form, "removeCurrentFolderIncludingAllSubFoldersToolStripMenuItem").PerformClick();
         Assert.False(Directory.Exists(inner));
         Assert.True(File.Exists(Path.Combine(upper, "a.txt")));
+    }
+
+    // Acts on the next dialog of type T that is shown, then lets it close itself.
+    static void WhenShown<T>(Action<T> act) where T : Form
+    {
+        Timer timer = new Timer { Interval = 100 };
+        timer.Tick += delegate
+        {
+            T dialog = Application.OpenForms.OfType<T>().FirstOrDefault(f => f.Visible);
+            if (dialog == null) return;
+            timer.Stop();
+            dialog.BeginInvoke(new MethodInvoker(() => act(dialog)));
+        };
+        timer.Start();
+    }
+
+    static string Executable(string folder, string name, string body)
+    {
+        string script = Path.Combine(folder, name);
+        File.WriteAllText(script, "#!/bin/sh\n" + body + "\n");
+        System.Diagnostics.Process.Start("chmod", "+x \"" + script + "\"").WaitForExit();
+        return script;
+    }
+
+    [Fact]
+    public void ADoubleClickedImageOpensInTheViewerAndOpenWithStartsTheChosenProgram()
+    {
+        if (InProgramFolder()) return;
+        string upper = MakeFolder("upper", 10);
+        using (var image = new System.Drawing.Bitmap(20, 10)) image.Save(Path.Combine(upper, "pic.png"));
+        string program = Executable(upper, "show.sh", "printf %s \"$1\" > \"" + upper + "/shown.txt\"");
+        frmMain form = Start(upper, upper);
+        DataGridView grid = Get<DataGridView>(form, "dataGridView1");
+        Get<ToolStripMenuItem>(form, "useBuiltInImageViewerToolStripMenuItem").PerformClick();
+        SelectOnly(grid, "pic.png");
+        Answer("Close");
+        Call(form, "dataGridView1_CellDoubleClick", grid, new DataGridViewCellEventArgs(1, grid.SelectedRows[0].Index));
+        Assert.StartsWith("|" + upper + "\\pic.png [20 x 10]", Seen.Single());
+
+        SelectOnly(grid, "a.txt");
+        Answer("=" + program);
+        Get<ToolStripMenuItem>(form, "toolStripMenuItem35").PerformClick();
+        Assert.True(WaitFor(() => File.Exists(Path.Combine(upper, "shown.txt")) && File.ReadAllText(Path.Combine(upper, "shown.txt")) != ""));
+        Assert.Equal(upper + "\\a.txt", File.ReadAllText(Path.Combine(upper, "shown.txt")).Trim());
+    }
+
+    [Fact]
+    public void FilesDraggedOrMovedBetweenPanesAndADeclinedOverwriteKeepsOnlyThatMovesSources()
+    {
+        if (InProgramFolder()) return;
+        string upper = MakeFolder("upper", 10, 20, 30), lower = MakeFolder("lower", 5);
+        frmMain form = Start(upper, lower);
+        DataGridView grid1 = Get<DataGridView>(form, "dataGridView1"), grid2 = Get<DataGridView>(form, "dataGridView2");
+
+        SelectOnly(grid1, "a.txt", "b.dat");
+        Answer("No");
+        Get<ToolStripMenuItem>(form, "toolStripMenuItem31").PerformClick();
+        Assert.True(File.Exists(Path.Combine(upper, "a.txt")) && File.Exists(Path.Combine(upper, "b.dat")));
+        Assert.Equal(20, new FileInfo(Path.Combine(lower, "b.dat")).Length);
+
+        // A drag with Shift held from the upper grid to the lower one moves.
+        SelectOnly(grid1, "c.txt");
+        Call(form, "dataGridView1_MouseDown", grid1, new MouseEventArgs(MouseButtons.Right, 1, 0, 0, 0));
+        Call(form, "dataGridView1_KeyDown", grid1, new KeyEventArgs(Keys.ShiftKey));
+        Call(form, "dataGridView2_DragDrop", grid2, new DragEventArgs(new DataObject("c.txt"), 0, 0, 0, DragDropEffects.Copy, DragDropEffects.Copy));
+        Assert.False(File.Exists(Path.Combine(upper, "c.txt")));
+        Assert.Equal(30, new FileInfo(Path.Combine(lower, "c.txt")).Length);
+
+        // Without Shift, a drag from the lower grid to the upper one copies.
+        Call(form, "dataGridView1_KeyUp", grid1, new KeyEventArgs(Keys.ShiftKey));
+        SelectOnly(grid2, "c.txt");
+        Call(form, "dataGridView2_MouseDown", grid2, new MouseEventArgs(MouseButtons.Right, 1, 0, 0, 0));
+        Call(form, "dataGridView1_DragDrop", grid1, new DragEventArgs(new DataObject("c.txt"), 0, 0, 0, DragDropEffects.Copy, DragDropEffects.Copy));
+        Assert.True(File.Exists(Path.Combine(upper, "c.txt")) && File.Exists(Path.Combine(lower, "c.txt")));
+    }
+
+    [Fact]
+    public void FilesRenamedFromTheirStampWithOrWithoutTheDashAndADateSet()
+    {
+        if (InProgramFolder()) return;
+        string upper = MakeFolder("upper", 10, 20);
+        File.SetLastWriteTime(Path.Combine(upper, "a.txt"), new DateTime(2020, 1, 2, 3, 4, 5));
+        File.SetLastAccessTime(Path.Combine(upper, "b.dat"), new DateTime(2021, 6, 7, 8, 9, 10));
+        frmMain form = Start(upper, upper);
+        DataGridView grid = Get<DataGridView>(form, "dataGridView1");
+
+        // The first settings rename by the last-modified stamp.
+        SelectOnly(grid, "a.txt");
+        Answer("Yes");
+        Get<ToolStripMenuItem>(form, "toolStripMenuItem4").PerformClick();
+        Get<ToolStripMenuItem>(form, "renameFilesUsingDateTimeLastAccessedToolStripMenuItem").PerformClick();
+        Get<ToolStripMenuItem>(form, "noDashBetweenYYYYMMDDAndHHMMSSToolStripMenuItem").PerformClick();
+        SelectOnly(Get<DataGridView>(form, "dataGridView2"), "b.dat");
+        Answer("Yes");
+        Get<ToolStripMenuItem>(form, "toolStripMenuItem6").PerformClick();
+        Assert.Equal(new[] { "20200102-030405.txt", "20210607080910.dat" }, Directory.GetFiles(upper).Select(Path.GetFileName).OrderBy(n => n));
+
+        SelectOnly(grid, "20200102-030405.txt");
+        WhenShown<frmSetFileDateTime>(dialog =>
+        {
+            All<DateTimePicker>(dialog).ElementAt(1).Value = new DateTime(2019, 12, 31, 23, 0, 0);
+            dialog.AcceptButton.PerformClick();
+        });
+        Get<ToolStripMenuItem>(form, "toolStripMenuItem3").PerformClick();
+        Assert.Equal(new DateTime(2019, 12, 31, 23, 0, 0), File.GetLastWriteTime(Path.Combine(upper, "20200102-030405.txt")));
+    }
+
+    [Fact]
+    public void FoldersMadeRenamedCopiedMovedAndMeasured()
+    {
+        if (InProgramFolder()) return;
+        string upper = MakeFolder("upper", 10, 20), lower = MakeFolder("lower");
+        MakeFolder("upper/inner", 30);
+        frmMain form = Start(upper, lower, "Enable Folder Drag Drop", "True");
+        TreeView tree1 = Get<TreeView>(form, "treeView1"), tree2 = Get<TreeView>(form, "treeView2");
+
+        Call(form, "toolStripStatusLabel1_Click", null, EventArgs.Empty);
+        Assert.Equal(upper, Clipboard.GetText());
+
+        Answer("OK", "OK");
+        Get<ToolStripMenuItem>(form, "getFolderSizetoolStripStatusLabel1TexttrueToolStripMenuItem").PerformClick();
+        Call(form, "treeView1_NodeMouseClick", tree1, new TreeNodeMouseClickEventArgs(tree1.Nodes[0], MouseButtons.Left, 1, 0, 0));
+        Get<ToolStripMenuItem>(form, "getFolderSizeToolStripMenuItem").PerformClick();
+        Assert.Equal("RECURSIVE FOLDER SIZE|Files size = 60 bytes\rNumber of files = 3\rNumber of folders = 1\r", Seen[0]);
+        Assert.StartsWith("Drive /.|Total Size = ", Seen[1]);
+
+        SelectInUpperTree(form, upper);
+        Answer("=renamed");
+        Get<ToolStripMenuItem>(form, "toolStripMenuItem46").PerformClick();
+        upper = Path.Combine(Path.GetDirectoryName(upper), "renamed");
+        Assert.True(File.Exists(Path.Combine(upper, "inner/a.txt")));
+
+        // Files only, then with the sub-folders by dragging the upper folder onto the lower tree.
+        SelectInUpperTree(form, upper);
+        Answer("Yes");
+        Get<ToolStripMenuItem>(form, "toolStripMenuItem80").PerformClick();
+        Assert.True(File.Exists(Path.Combine(lower, "renamed/a.txt")));
+        Assert.False(Directory.Exists(Path.Combine(lower, "renamed/inner")));
+        Answer("Yes");
+        Call(form, "treeView1_MouseDown", tree1, new MouseEventArgs(MouseButtons.Right, 1, 0, 0, 0));
+        Call(form, "treeView2_DragDrop", tree2, new DragEventArgs(new DataObject(upper), 0, 0, 0, DragDropEffects.Copy, DragDropEffects.Copy));
+        Assert.True(File.Exists(Path.Combine(lower, "renamed/inner/a.txt")));
+
+        // A cancelled move keeps the folder; a finished one removes it.
+        SelectInUpperTree(form, Path.Combine(upper, "inner"));
+        Answer("Cancel");
+        Get<ToolStripMenuItem>(form, "toolStripMenuItem48").PerformClick();
+        Assert.True(Directory.Exists(Path.Combine(upper, "inner")));
+        Answer("Yes");
+        Get<ToolStripMenuItem>(form, "toolStripMenuItem48").PerformClick();
+        Assert.False(Directory.Exists(Path.Combine(upper, "inner")));
+        Assert.True(File.Exists(Path.Combine(lower, "inner/a.txt")));
+
+        Answer("=made");
+        Get<ToolStripMenuItem>(form, "toolStripMenuItem19").PerformClick();
+        Assert.True(Directory.Exists(Path.Combine(lower, "made")));
+    }
+
+    static string StandIns => File.Exists("stand-ins.log") ? File.ReadAllText("stand-ins.log") : "";
+
+    [Fact]
+    public void MonitoringAlertsInTheToolBarUntilDisabledAndIsForcedOffAfterTheTrial()
+    {
+        if (InProgramFolder()) return;
+        string upper = MakeFolder("upper", 10), watched = MakeFolder("watched");
+        frmMain form = Start(upper, upper, "Disable Folder Monitoring", "False", "Monitored Folder", watched, "Folder Monitoring File Create Alert", "True");
+        ToolStripLabel alert = Get<ToolStripLabel>(form, "toolStripLabel2");
+        File.WriteAllText(Path.Combine(watched, "new.txt"), "12345");
+        Assert.True(WaitFor(() => alert.Text.StartsWith("\"" + watched + "/new.txt\" [Created]")));
+        Answer("OK");
+        Call(form, "toolStripLabel2_MouseDown", alert, new MouseEventArgs(MouseButtons.Right, 1, 0, 0, 0));
+        Assert.StartsWith(watched + "/new.txt|", Seen.Single());
+        Assert.Contains("Size: 5 bytes", Seen.Single());
+
+        Get<ToolStripMenuItem>(form, "disableFolderMonitoringToolStripMenuItem").PerformClick();
+        Assert.Null(alert.Text);
+        form.Close();
+
+        File.WriteAllLines(TrialFile, new[] { DateTime.Now.AddDays(-40).ToString(), "?" });
+        form = Start(upper, upper, "Disable Folder Monitoring", "False");
+        ToolStripMenuItem disable = Get<ToolStripMenuItem>(form, "disableFolderMonitoringToolStripMenuItem");
+        Assert.True(disable.Checked && !disable.Enabled);
+    }
+
+    [Fact]
+    public void ShortcutsOnTheDesktopAndInAPane()
+    {
+        if (InProgramFolder()) return;
+        string upper = MakeFolder("upper", 10);
+        frmMain form = Start(upper, upper);
+        SelectOnly(Get<DataGridView>(form, "dataGridView1"), "a.txt");
+        Answer("=Notes");
+        Get<ToolStripMenuItem>(form, "toolStripMenuItem14").PerformClick();
+        string desktop = "C:/Documents and Settings/" + Environment.UserName + "/Desktop/Notes.lnk";
+        Assert.Equal("TargetPath=" + upper + "\\a.txt", File.ReadAllLines(desktop)[0]);
+
+        Answer("=" + Path.Combine(upper, "a.txt"), "=Link");
+        Get<ToolStripMenuItem>(form, "toolStripMenuItem29").PerformClick();
+        Assert.Equal("TargetPath=" + upper.Replace('/', '\\') + "\\a.txt", File.ReadAllLines(Path.Combine(upper, "Link.lnk"))[0]);
+    }
+
+    [Fact]
+    public void ZippingMakesAnArchiveOrAddsToOneAndNeedsWinZip()
+    {
+        if (InProgramFolder()) return;
+        string upper = MakeFolder("upper", 10, 20), archive = Path.Combine(Application.StartupPath, "files.zip");
+        frmMain form = Start(upper, upper);
+        SelectOnly(Get<DataGridView>(form, "dataGridView1"), "a.txt");
+        Answer("=" + archive);
+        Get<ToolStripMenuItem>(form, "toolStripMenuItem63").PerformClick();
+        Assert.True(WaitFor(() => File.Exists(archive) && File.ReadAllText(archive).Contains("a.txt")));
+
+        SelectOnly(Get<DataGridView>(form, "dataGridView2"), "b.dat");
+        Answer("=" + archive, "OK");
+        Get<ToolStripMenuItem>(form, "toolStripMenuItem65").PerformClick();
+        Assert.True(WaitFor(() => File.ReadAllText(archive).Contains("b.dat")));
+        Assert.Contains("a.txt", File.ReadAllText(archive));
+
+        const string winZip = "C:\\Program Files\\WinZip\\WZZIP.EXE";
+        File.Delete(winZip);
+        Answer("OK");
+        Get<ToolStripMenuItem>(form, "toolStripMenuItem63").PerformClick();
+        Assert.Equal("WinZip Command Line Support Add-On Required|Missing " + winZip + "!", Seen.Last());
+    }
+
+    [Fact]
+    public void IconsExtractedFromTheSelectedFileOrAChosenOne()
+    {
+        if (InProgramFolder()) return;
+        string upper = MakeFolder("upper", 10, 20);
+        frmMain form = Start(upper, upper);
+        SelectOnly(Get<DataGridView>(form, "dataGridView1"), "a.txt");
+        Answer("Save Icon");
+        Get<ToolStripMenuItem>(form, "toolStripMenuItem67").PerformClick();
+        Assert.True(File.Exists(Path.Combine(upper, "a.ico")));
+
+        Answer("=" + Path.Combine(upper, "b.dat"), "Save Icon");
+        Get<ToolStripButton>(form, "toolStripButton11").PerformClick();
+        Assert.True(File.Exists(Path.Combine(upper, "b.ico")));
+    }
+
+    [Fact]
+    public void TheImageBrowserShowsThePanesImagesAndKeepsItsSizeAndWindow()
+    {
+        if (InProgramFolder()) return;
+        string upper = MakeFolder("upper", 10);
+        using (var image = new System.Drawing.Bitmap(20, 10)) image.Save(Path.Combine(upper, "pic.png"));
+        frmMain form = Start(upper, upper, "Thumbnail Image Size Index", "1", "Thumbnail Window Left", "10", "Thumbnail Window Top", "20", "Thumbnail Window Width", "400", "Thumbnail Window Height", "300");
+        int shown = -1;
+        WhenShown<frmDisplayThumbnails>(dialog =>
+        {
+            shown = All<ListView>(dialog).Single().Items.Count;
+            All<ComboBox>(dialog).Single().SelectedIndex = 3;
+            dialog.Width = 500;
+            dialog.Close();
+        });
+        Get<ToolStripButton>(form, "toolStripButton5").PerformClick();
+        Assert.Equal(1, shown);
+        Hashtable settings = Get<Hashtable>(form, "hshCFGItems");
+        Assert.Equal(new object[] { "3", "500", "300" }, new[] { settings["Thumbnail Image Size Index"], settings["Thumbnail Window Width"], settings["Thumbnail Window Height"] });
+    }
+
+    [Fact]
+    public void ToolsSearchRunCommandWindowControlPanelFormatNetworkDrivesAndEject()
+    {
+        if (InProgramFolder()) return;
+        string upper = MakeFolder("upper", 10);
+        string program = Executable(upper, "run.sh", "printf %s \"$1\" > \"" + upper + "/ran.txt\"");
+        frmMain form = Start(upper, upper);
+
+        Get<ToolStripButton>(form, "toolStripButton7").PerformClick();
+        Answer("=" + program + " hello");
+        Get<ToolStripButton>(form, "toolStripButton8").PerformClick();
+        Assert.True(WaitFor(() => File.Exists(Path.Combine(upper, "ran.txt")) && File.ReadAllText(Path.Combine(upper, "ran.txt")) == "hello"));
+        Get<ToolStripButton>(form, "toolStripButton9").PerformClick();
+        Get<ToolStripMenuItem>(form, "toolStripMenuItem71").PerformClick();
+        Get<ToolStripMenuItem>(form, "desktopIconsSettingToolStripMenuItem").PerformClick();
+        Answer("Cancel", "=Backup");
+        Get<ToolStripMenuItem>(form, "formatDriveToolStripMenuItem").PerformClick();
+        Get<ToolStripMenuItem>(form, "formatDriveToolStripMenuItem").PerformClick();
+        Answer("=\\\\server\\share");
+        Get<ToolStripMenuItem>(form, "mapNetworkDriveToolStripMenuItem").PerformClick();
+        Get<ToolStripMenuItem>(form, "disconnectToolStripMenuItem").PerformClick();
+        Get<ToolStripButton>(form, "EjectDrive").PerformClick();
+        Get<ToolStripMenuItem>(form, "driveToEjectToolStripMenuItem").PerformClick();
+        Get<ToolStripButton>(form, "EjectDrive").PerformClick();
+        Get<ToolStripButton>(form, "CloseDrive").PerformClick();
+        Get<ToolStripMenuItem>(form, "ejectDriveToolStripMenuItem2").PerformClick();
+
+        string drive = upper.Substring(0, 2);
+        Assert.True(WaitFor(() => StandIns.Split('\n').Length > 11), StandIns);
+        // The commands started without waiting may record in any order.
+        Assert.Equal(new[]
+        {
+            "ShellExecute find " + upper + "\\",
+            "CMD.exe /k cd /d " + upper,
+            "CMD.exe /c Control printers",
+            "CMD.exe /c Control desk.cpl,,@Web",
+            "CMD.exe /c format " + drive + " /q /x /y /v:Backup",
+            // Mono's start of a program reads "\\" before a letter as one backslash.
+            "net.exe use Z: \\server\\share /Y",
+            "net.exe use " + drive + " /DELETE /Y",
+            "mciSendString set cdaudio!D: door open",
+            "mciSendString set cdaudio!" + drive + " door open",
+            "mciSendString set cdaudio!" + drive + " door closed",
+            "mciSendString set cdaudio!" + drive + " door open",
+        }.OrderBy(l => l), StandIns.Trim().Split('\n').OrderBy(l => l));
+    }
+
+    [Fact]
+    public void PreferencesApplyAtOnceAndAtTheNextStartFromTheirOwnSettings()
+    {
+        if (InProgramFolder()) return;
+        string upper = MakeFolder("upper", 10);
+        frmMain form = Start(upper, upper, "Upper Pane Column Headers Font Name", "DejaVu Serif", "Upper Pane Column Headers Font Size", "14", "Upper Pane Grid Line Color", "-65536");
+        DataGridView grid = Get<DataGridView>(form, "dataGridView1");
+        Assert.Equal("DejaVu Serif", grid.ColumnHeadersDefaultCellStyle.Font.Name);
+        Assert.Equal(14, grid.ColumnHeadersDefaultCellStyle.Font.Size);
+
+        Answer("OK");
+        Get<ToolStripMenuItem>(form, "toolStripMenuItem40").PerformClick();
+        Assert.Equal(-65536, grid.GridColor.ToArgb());
+        Answer("OK");
+        Get<ToolStripMenuItem>(form, "toolStripMenuItem38").PerformClick();
+        Hashtable settings = Get<Hashtable>(form, "hshCFGItems");
+        Assert.Equal(grid.Font.Name, settings["Upper Pane Font Name"]);
+        Answer("OK");
+        Get<ToolStripMenuItem>(form, "toolStripMenuItem45").PerformClick();
+        Assert.Equal(Get<DataGridView>(form, "dataGridView2").ColumnHeadersDefaultCellStyle.BackColor.ToArgb().ToString(), settings["Lower Pane Column Headers Background Color"]);
+    }
+
+    [Fact]
+    public void OptionsAreKeptAcrossARestart()
+    {
+        if (InProgramFolder()) return;
+        string upper = MakeFolder("upper", 10);
+        frmMain form = Start(upper, upper);
+        Names(Get<DataGridView>(form, "dataGridView1"));
+        string[] options = { "showElapsedTimeAfterCopyingFilesToolStripMenuItem", "moveDeletedFilesToTheRecycleBinToolStripMenuItem", "displayDeleteConfirmationDialogToolStripMenuItem", "useBuiltInImageViewerToolStripMenuItem" };
+        bool[] before = options.Select(o => Get<ToolStripMenuItem>(form, o).Checked).ToArray();
+        foreach (string option in options) Get<ToolStripMenuItem>(form, option).PerformClick();
+        Get<ToolStripMenuItem>(form, "exitToolStripMenuItem1").PerformClick();
+
+        form = new frmMain();
+        form.Show();
+        Assert.Equal(before.Select(b => !b), options.Select(o => Get<ToolStripMenuItem>(form, o).Checked));
+    }
+
+    [Fact]
+    public void BookmarksSaveTheFoldersEachWithItsOwnIndexAndAreListed()
+    {
+        if (InProgramFolder()) return;
+        string upper = MakeFolder("upper", 10), lower = MakeFolder("lower", 10);
+        frmMain form = Start(upper, lower);
+        Names(Get<DataGridView>(form, "dataGridView1"));
+        Get<ToolStripButton>(form, "toolStripButton12").PerformClick();
+        Get<ToolStripButton>(form, "toolStripButton12").PerformClick();
+        Assert.Equal("These folders have already been bookmarked!", Get<ToolStripStatusLabel>(form, "toolStripStatusLabel").Text);
+        SelectInUpperTree(form, lower);
+        Get<ToolStripButton>(form, "toolStripButton12").PerformClick();
+
+        string label = Get<ToolStripStatusLabel>(form, "toolStripStatusLabel1").Text;
+        string[] expected = { "0|" + upper + "|" + lower, "1|" + label + "|" + lower };
+        Assert.Equal(expected, File.ReadAllLines("Bookmarks/bookmark.txt"));
+        Assert.True(File.Exists("Bookmarks/TurboBrowser.1"));
+        string[] listed = null;
+        WhenShown<frmBookmarks>(dialog =>
+        {
+            listed = All<ListBox>(dialog).Single().Items.Cast<string>().ToArray();
+            dialog.Close();
+        });
+        Get<ToolStripButton>(form, "toolStripButton13").PerformClick();
+        Assert.Equal(expected, listed);
+    }
+
+    [Fact]
+    public void RegistrationAboutHelpWebSiteInstancesAndExit()
+    {
+        if (InProgramFolder()) return;
+        string upper = MakeFolder("upper", 10);
+        frmMain form = Start(upper, upper);
+        Answer("=WRONG-CODE", "OK");
+        Get<ToolStripMenuItem>(form, "toolStripMenuItem53").PerformClick();
+        Answer("OK");
+        Get<ToolStripMenuItem>(form, "aboutToolStripMenuItem").PerformClick();
+        Answer("OK");
+        Get<ToolStripMenuItem>(form, "toolStripMenuItem52").PerformClick();
+        Answer("OK");
+        Get<ToolStripButton>(form, "toolStripButton6").PerformClick();
+        Assert.Equal("WARNING|Invalid registration code!", Seen[1]);
+        Assert.EndsWith("|Turbo Browser\nVersion " + Get<string>(form, "sVersion") + "\nTrial Version [30 days left]", Seen[2]);
+        Assert.StartsWith("ERROR ACCESSING WEB SITE|", Seen[3]);
+        Assert.Equal("|" + System.Diagnostics.Process.GetProcessesByName("TurboBrowser").Length, Seen[4]);
+
+        Get<ToolStripMenuItem>(form, "contentsToolStripMenuItem").PerformClick();
+        Get<ToolStripMenuItem>(form, "toolStripMenuItem51").PerformClick();
+        Assert.True(WaitFor(() => StandIns.Split('\n').Length > 2));
+        Assert.Equal(new[] { "WinHLP32.exe TURBOBROWSER.HLP", "WinHLP32.exe TurboBrowser.HLP" }, StandIns.Trim().Split('\n').OrderBy(l => l, StringComparer.Ordinal));
+
+        foreach (string exit in new[] { "exitToolStripMenuItemExit", "exitToolStripButton", "toolStripButton3" })
+        {
+            form = new frmMain();
+            form.Show();
+            Names(Get<DataGridView>(form, "dataGridView1"));
+            Get<Hashtable>(form, "hshCFGItems")["Turbo Mode Threshold"] = exit.Length.ToString();
+            Get<ToolStripItem>(form, exit).PerformClick();
+            var saved = new Hashtable();
+            frmCDLIBMain.CFGFile_IO(Settings, saved, "read");
+            Assert.True(form.IsDisposed && (string)saved["Turbo Mode Threshold"] == exit.Length.ToString(), exit);
+        }
     }
 }

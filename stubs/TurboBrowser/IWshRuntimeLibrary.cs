@@ -36,6 +36,8 @@ namespace IWshRuntimeLibrary
 
             public void Save()
             {
+                // The folder asked for (a Windows user's Desktop) is made when missing.
+                Directory.CreateDirectory(Path.GetDirectoryName(Path.GetFullPath(sPathLink)));
                 File.WriteAllLines(sPathLink, new[] { "TargetPath=" + TargetPath, "WorkingDirectory=" + WorkingDirectory, "Description=" + Description });
             }
         }

@@ -35,8 +35,19 @@ namespace IconExtractorApp
             ClientSize = new Size(255, 70);
             FormBorderStyle = FormBorderStyle.FixedDialog;
             Text = "Icon Extractor";
-            Load += delegate
+            Shown += delegate
             {
+                // Opened from the tool bar, no file is given: it is chosen here.
+                if (sDLLEXEName == null)
+                {
+                    OpenFileDialog dlg = new OpenFileDialog { Title = "Extract icons from?" };
+                    if (dlg.ShowDialog() != DialogResult.OK)
+                    {
+                        Close();
+                        return;
+                    }
+                    sDLLEXEName = dlg.FileName;
+                }
                 Text = "Icon Extractor - " + Path.GetFileName(sDLLEXEName);
                 icon = Icon.ExtractAssociatedIcon(sDLLEXEName);
                 pctIcon.Image = icon.ToBitmap();
