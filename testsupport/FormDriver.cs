@@ -61,6 +61,8 @@ static class FormDriver
                 : All<Button>(dialog).FirstOrDefault(b => b.Text.Replace("&", "") == answer);
             if (target == null && answer != "Close") return;
             known.Add(dialog);
+            // Once closed it may be shown again (a common dialog is one form), to be answered anew.
+            dialog.VisibleChanged += delegate { if (!dialog.Visible) known.Remove(dialog); };
             Seen.Add(dialog.Text + "|" + MessageOf(dialog));
             queue.Dequeue();
             if (queue.Count == 0) timer.Stop();
@@ -74,6 +76,20 @@ static class FormDriver
             }
             else
                 dialog.BeginInvoke(new MethodInvoker(((Button)target).PerformClick));
+        };
+        timer.Start();
+    }
+
+    // Acts on the next dialog of type T that is shown (the action closes it).
+    public static void WhenShown<T>(Action<T> act) where T : Form
+    {
+        Timer timer = new Timer { Interval = 100 };
+        timer.Tick += delegate
+        {
+            T dialog = Application.OpenForms.OfType<T>().FirstOrDefault(f => f.Visible);
+            if (dialog == null) return;
+            timer.Stop();
+            dialog.BeginInvoke(new MethodInvoker(() => act(dialog)));
         };
         timer.Start();
     }

@@ -16,16 +16,17 @@ static class ProgramFolder
     // In the test runner: runs the calling test again in its own process, fails with its output
     // when it fails (it is run up to twice more first: Mono's GDI+ and X fail now and then on a
     // busy machine), and returns true. In the copy: false. Data files named are copied in too.
-    public static bool Run(string[] dataFiles, [CallerMemberName] string test = null)
+    // MONO_IOMAP is set as start.sh sets it for the program ("all", or "" for none).
+    public static bool Run(string[] dataFiles, [CallerMemberName] string test = null, string iomap = "all")
     {
         if (Environment.GetEnvironmentVariable(Variable) != null) return false;
-        string failure = RunOnce(test, dataFiles);
-        for (int attempt = 2; attempt <= 3 && failure != null; attempt++) failure = RunOnce(test, dataFiles);
+        string failure = RunOnce(test, dataFiles, iomap);
+        for (int attempt = 2; attempt <= 3 && failure != null; attempt++) failure = RunOnce(test, dataFiles, iomap);
         Assert.True(failure == null, failure);
         return true;
     }
 
-    static string RunOnce(string test, string[] dataFiles)
+    static string RunOnce(string test, string[] dataFiles, string iomap)
     {
         string tests = Path.GetDirectoryName(new Uri(typeof(ProgramFolder).Assembly.CodeBase).LocalPath);
         string program = Path.GetFullPath(Path.Combine(tests, "../../../../../bin"));
@@ -49,7 +50,8 @@ static class ProgramFolder
         start.EnvironmentVariables["HOME"] = Directory.CreateDirectory(Path.Combine(folder, "home")).FullName;
         // Mono's file dialogs open in the Desktop folder and refuse to work without one.
         Directory.CreateDirectory(Path.Combine(folder, "home", "Desktop"));
-        start.EnvironmentVariables["MONO_IOMAP"] = "all";
+        if (iomap == "") start.EnvironmentVariables.Remove("MONO_IOMAP");
+        else start.EnvironmentVariables["MONO_IOMAP"] = iomap;
         start.EnvironmentVariables[Variable] = folder;
         using (Process p = Process.Start(start))
         {

@@ -351,20 +351,6 @@ public class TurboBrowserTests : IDisposable
         Assert.True(File.Exists(Path.Combine(upper, "a.txt")));
     }
 
-    // Acts on the next dialog of type T that is shown, then lets it close itself.
-    static void WhenShown<T>(Action<T> act) where T : Form
-    {
-        Timer timer = new Timer { Interval = 100 };
-        timer.Tick += delegate
-        {
-            T dialog = Application.OpenForms.OfType<T>().FirstOrDefault(f => f.Visible);
-            if (dialog == null) return;
-            timer.Stop();
-            dialog.BeginInvoke(new MethodInvoker(() => act(dialog)));
-        };
-        timer.Start();
-    }
-
     static string Executable(string folder, string name, string body)
     {
         string script = Path.Combine(folder, name);
