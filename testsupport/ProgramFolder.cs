@@ -12,6 +12,7 @@ using Xunit;
 static class ProgramFolder
 {
     const string Variable = "PROGRAM_TEST_FOLDER";
+    public const string PassedLine = "[test passed]";
 
     // In the test runner: runs the calling test again in its own process, fails with its output
     // when it fails (it is run up to twice more first: Mono's GDI+ and X fail now and then on a
@@ -61,7 +62,7 @@ static class ProgramFolder
             if (!ended) p.Kill();
             p.WaitForExit();
             Directory.Delete(folder, true);
-            if (ended && p.ExitCode == 0) return null;
+            if (ended && (p.ExitCode == 0 || output.Result.TrimEnd().EndsWith(PassedLine))) return null;
             return test + (ended ? " failed:\n" : " timed out:\n") + output.Result + errors.Result;
         }
     }
@@ -77,6 +78,8 @@ static class ScenarioHost
         {
             Type test = typeof(ScenarioHost).Assembly.GetTypes().First(t => t.GetMethod(args[0]) != null);
             test.GetMethod(args[0]).Invoke(Activator.CreateInstance(test), null);
+            // Said before the exit, where Mono may still fail finalizing a form the test left.
+            Console.WriteLine(ProgramFolder.PassedLine);
             // Forms left open are disposed here: Mono fails when it finalizes them at exit.
             foreach (Form form in Application.OpenForms.Cast<Form>().ToList()) form.Dispose();
             return 0;

@@ -15,6 +15,8 @@ Public Module FormDriver
     ' In the test runner: runs the calling test again in its own process, in a new copy of the
     ' program folder, fails with its output when it fails, and returns True. In that copy: False.
     ' A test that fails is run up to twice more: Mono's GDI+ and X fail now and then on a busy machine.
+    Public Const PassedLine As String = "[test passed]"
+
     Public Function RunInProgramFolder(<CallerMemberName> Optional ByVal sTest As String = Nothing) As Boolean
         If Environment.GetEnvironmentVariable(TestFolderVariable) IsNot Nothing Then Return False
         Dim sFailure As String = RunInNewProgramFolder(sTest)
@@ -46,6 +48,10 @@ Public Module FormDriver
         Directory.CreateDirectory(Path.Combine(sFolder, "Desktop"))
         psi.EnvironmentVariables("HOME") = sFolder
         psi.EnvironmentVariables("MONO_IOMAP") = "all"
+        ' A larger nursery keeps Mono's collector, and with it the finalizing of the dialogs the
+        ' program leaves undisposed (which Mono's Form.Dispose cannot do off the UI thread), out of
+        ' a test's short run.
+        psi.EnvironmentVariables("MONO_GC_PARAMS") = "nursery-size=64m"
         psi.EnvironmentVariables("windir") = Path.GetFullPath(Path.Combine(sProgram, "../stubs"))
         psi.EnvironmentVariables(TestFolderVariable) = sFolder
         Using p As Process = Process.Start(psi)
@@ -55,7 +61,7 @@ Public Module FormDriver
             If Not bEnded Then p.Kill()
             p.WaitForExit()
             Directory.Delete(sFolder, True)
-            If bEnded AndAlso p.ExitCode = 0 Then Return Nothing
+            If bEnded AndAlso (p.ExitCode = 0 OrElse sOutput.Result.TrimEnd().EndsWith(PassedLine)) Then Return Nothing
             Return sTest & If(bEnded, " failed:", " timed out:") & vbLf & sOutput.Result & sErrors.Result
         End Using
     End Function
@@ -152,6 +158,8 @@ Module ScenarioHost
         Try
             Dim test As Type = GetType(ScenarioHost).Assembly.GetTypes().First(Function(t) t.GetMethod(args(0)) IsNot Nothing)
             test.GetMethod(args(0)).Invoke(Activator.CreateInstance(test), Nothing)
+            ' Said before the exit, where Mono may still fail finalizing a form the test left.
+            Console.WriteLine(PassedLine)
             Return 0
         Catch ex As Exception
             Console.Error.WriteLine(If(ex.InnerException, ex).ToString())

@@ -392,7 +392,8 @@ namespace MyDB
       nMemoWidth = Convert.ToInt32(RecView.sMemoWidth);
       nMemoNumLines = Convert.ToInt32(RecView.sMemoNumLines);
 
-      SaveRecView(cmbTables.Items[cmbTables.SelectedIndex].ToString());
+      // Saved under the table the layout was loaded for, which the grid shows.
+      SaveRecView(sTableName);
 
       // Labels exist for every column, while the other controls only up to their counters.
       // Removing them leaves the dialog empty for the next record.

@@ -88,10 +88,12 @@ namespace MyDB
                 return;
             userDataGridView.EndEdit();
             bindingSource1.EndEdit();
-            DataRow[] changed = userTable.Rows.Cast<DataRow>().Where(r => r.RowState == DataRowState.Modified || r.RowState == DataRowState.Added).ToArray();
+            string[] sFields = userTable.Columns.Cast<DataColumn>().Select(c => c.ColumnName).Where(c => c != PrimaryKey).ToArray();
+            // The grid adds a row as soon as its new row is entered; one nothing was typed into is
+            // left out.
+            DataRow[] changed = userTable.Rows.Cast<DataRow>().Where(r => r.RowState == DataRowState.Modified || (r.RowState == DataRowState.Added && sFields.Any(f => !(r[f] is DBNull)))).ToArray();
             if (changed.Length == 0)
                 return;
-            string[] sFields = userTable.Columns.Cast<DataColumn>().Select(c => c.ColumnName).Where(c => c != PrimaryKey).ToArray();
             try
             {
                 foreach (DataRow row in changed)
@@ -111,8 +113,9 @@ namespace MyDB
                         cmd.ExecuteNonQuery();
                     }
                 }
-                userTable.AcceptChanges();
-                if (changed.Any(r => r.RowState == DataRowState.Unchanged && r[PrimaryKey] is DBNull))
+                foreach (DataRow row in changed)
+                    row.AcceptChanges();
+                if (changed.Any(r => r[PrimaryKey] is DBNull))
                     LoadPage();
             }
             catch (Exception ex)

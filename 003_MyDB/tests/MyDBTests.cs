@@ -276,6 +276,18 @@ public class MyDBTests
         grid.CurrentCell = grid.Rows[2].Cells["Title"];
         Application.DoEvents();
         Assert.Equal("Bravo", Query("SELECT Title FROM Movies WHERE ID = 2"));
+
+        // The new row adds a record only when something is typed into it.
+        grid.CurrentCell = grid.Rows[grid.NewRowIndex].Cells["Title"];
+        grid.CurrentCell = grid.Rows[0].Cells["Title"];
+        Application.DoEvents();
+        Assert.Equal("5", Query("SELECT COUNT(*) FROM Movies"));
+        grid.CurrentCell = grid.Rows[grid.NewRowIndex].Cells["Title"];
+        grid.BeginEdit(true);
+        grid.EditingControl.Text = "Foxtrot";
+        grid.CurrentCell = grid.Rows[0].Cells["Title"];
+        Application.DoEvents();
+        Assert.Equal("6|Foxtrot", Query("SELECT ID, Title FROM Movies WHERE ID = 6"));
     }
 
     [Fact]
@@ -288,7 +300,7 @@ public class MyDBTests
         WhenShown<frmRecView>(dialog =>
         {
             Control Field(string name) => All<Control>(dialog).Single(c => c.Name == name);
-            shown = string.Join("|", Field("Title").Text, Field("Genre").Text, All<DateTimePicker>(dialog).Single().Value.ToString("yyyy-MM-dd"), ((CheckBox)Field("Seen")).Checked, ((TextBox)Field("Notes")).Multiline, Field("Price").Text);
+            shown = string.Join("|", Field("Title").Text, Field("Title").Width, Field("Genre").Text, All<DateTimePicker>(dialog).Single().Value.ToString("yyyy-MM-dd"), ((CheckBox)Field("Seen")).Checked, ((TextBox)Field("Notes")).Multiline, Field("Price").Text);
             Field("Title").Text = "Alpha";
             ((ComboBox)Field("Genre")).SelectedItem = "Action";
             ((CheckBox)Field("Seen")).Checked = false;
@@ -297,7 +309,8 @@ public class MyDBTests
         });
         Call(form, "userDataGridView_RowHeaderMouseClick", Grid(form), new DataGridViewCellMouseEventArgs(-1, 0, 0, 0, new MouseEventArgs(MouseButtons.Left, 1, 0, 0, 0)));
         Application.DoEvents();
-        Assert.Equal("A|Drama|2001-01-01|True|True|1.5", shown);
+        // A title of 50 characters is as wide as the 420-pixel view allows: 420 - 80 - 60.
+        Assert.Equal("A|280|Drama|2001-01-01|True|True|1.5", shown);
         Assert.Equal("Alpha|3|0", Query("SELECT Title, Genre, Seen FROM Movies WHERE ID = 1"));
         var layout = new Hashtable();
         frmCDLIBMain.CFGFile_IO("Movies_recview.mdf", layout, "read");
