@@ -44,18 +44,30 @@ static class FormDriver
     // text into the window's box (a file dialog's file name) and presses its accept button.
     public static void Answer(params string[] answers)
     {
-        Queue<string> queue = new Queue<string>(answers);
+        int next = 0;
+        Form seenLast = null;
         // Windows open now are not ours to answer; a hidden one (a dialog shown again) is.
         HashSet<Form> known = new HashSet<Form>(Application.OpenForms.Cast<Form>().Where(f => f.Visible));
         Timer timer = new Timer { Interval = 100 };
         timer.Tick += delegate
         {
+            if (next == answers.Length)
+            {
+                timer.Stop();
+                return;
+            }
             // Only the window on top is answered, and only by an answer that fits it (a box to
             // type in, a button of that name): until then it waits, as a window it opens may be
             // the one meant.
             Form dialog = Application.OpenForms.Cast<Form>().LastOrDefault(f => f.Modal && f.Visible);
-            if (dialog == null || known.Contains(dialog)) return;
-            string answer = queue.Peek();
+            // A window under a modal one of its own is disabled until that one has closed; and one
+            // is answered at the second tick that finds it, when it is done showing.
+            if (dialog == null || known.Contains(dialog) || !dialog.Enabled || dialog != seenLast)
+            {
+                seenLast = dialog;
+                return;
+            }
+            string answer = answers[next];
             Control target = answer.StartsWith("=")
                 ? (Control)All<TextBox>(dialog).FirstOrDefault() ?? All<ComboBox>(dialog).FirstOrDefault(c => c.DropDownStyle == ComboBoxStyle.DropDown)
                 : All<Button>(dialog).FirstOrDefault(b => b.Text.Replace("&", "") == answer);
@@ -64,18 +76,24 @@ static class FormDriver
             // Once closed it may be shown again (a common dialog is one form), to be answered anew.
             dialog.VisibleChanged += delegate { if (!dialog.Visible) known.Remove(dialog); };
             Seen.Add(dialog.Text + "|" + MessageOf(dialog));
-            queue.Dequeue();
-            if (queue.Count == 0) timer.Stop();
-            // The answer runs after this tick, so a window that it opens is answered in turn.
-            if (answer == "Close")
-                dialog.BeginInvoke(new MethodInvoker(dialog.Close));
-            else if (answer.StartsWith("="))
+            next++;
+            // The answer runs after this tick, so a window that it opens is answered in turn. A
+            // button that cannot be pressed yet (its window still busy showing) is tried again.
+            Button button = answer == "Close" ? null : answer.StartsWith("=") ? (Button)dialog.AcceptButton : (Button)target;
+            if (answer.StartsWith("=")) target.Text = answer.Substring(1);
+            dialog.BeginInvoke(new MethodInvoker(delegate
             {
-                target.Text = answer.Substring(1);
-                dialog.BeginInvoke(new MethodInvoker(dialog.AcceptButton.PerformClick));
-            }
-            else
-                dialog.BeginInvoke(new MethodInvoker(((Button)target).PerformClick));
+                if (button == null)
+                    dialog.Close();
+                else if (button.CanSelect)
+                    button.PerformClick();
+                else
+                {
+                    known.Remove(dialog);
+                    Seen.RemoveAt(Seen.Count - 1);
+                    next--;
+                }
+            }));
         };
         timer.Start();
     }

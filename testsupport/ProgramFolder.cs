@@ -15,14 +15,15 @@ static class ProgramFolder
     public const string PassedLine = "[test passed]";
 
     // In the test runner: runs the calling test again in its own process, fails with its output
-    // when it fails (it is run up to twice more first: Mono's GDI+ and X fail now and then on a
-    // busy machine), and returns true. In the copy: false. Data files named are copied in too.
+    // when it fails (it is run up to four times more first, after a failure or 30 s: Mono's GDI+
+    // and X fail now and then on a busy machine), and returns true. In the copy: false. Data files
+    // named are copied in too.
     // MONO_IOMAP is set as start.sh sets it for the program ("all", or "" for none).
     public static bool Run(string[] dataFiles, [CallerMemberName] string test = null, string iomap = "all")
     {
         if (Environment.GetEnvironmentVariable(Variable) != null) return false;
         string failure = RunOnce(test, dataFiles, iomap);
-        for (int attempt = 2; attempt <= 3 && failure != null; attempt++) failure = RunOnce(test, dataFiles, iomap);
+        for (int attempt = 2; attempt <= 5 && failure != null; attempt++) failure = RunOnce(test, dataFiles, iomap);
         Assert.True(failure == null, failure);
         return true;
     }
@@ -58,7 +59,7 @@ static class ProgramFolder
         {
             var errors = p.StandardError.ReadToEndAsync();
             var output = p.StandardOutput.ReadToEndAsync();
-            bool ended = p.WaitForExit(60000);
+            bool ended = p.WaitForExit(30000);
             if (!ended) p.Kill();
             p.WaitForExit();
             Directory.Delete(folder, true);

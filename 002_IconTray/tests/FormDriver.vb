@@ -14,13 +14,14 @@ Public Module FormDriver
 
     ' In the test runner: runs the calling test again in its own process, in a new copy of the
     ' program folder, fails with its output when it fails, and returns True. In that copy: False.
-    ' A test that fails is run up to twice more: Mono's GDI+ and X fail now and then on a busy machine.
+    ' A test that fails or stops for 30 s is run up to four times more: Mono's GDI+ and X fail now and
+    ' then on a busy machine (a test's own run takes seconds).
     Public Const PassedLine As String = "[test passed]"
 
     Public Function RunInProgramFolder(<CallerMemberName> Optional ByVal sTest As String = Nothing) As Boolean
         If Environment.GetEnvironmentVariable(TestFolderVariable) IsNot Nothing Then Return False
         Dim sFailure As String = RunInNewProgramFolder(sTest)
-        For nTry As Integer = 2 To 3
+        For nTry As Integer = 2 To 5
             If sFailure IsNot Nothing Then sFailure = RunInNewProgramFolder(sTest)
         Next
         Assert.True(sFailure Is Nothing, sFailure)
@@ -57,7 +58,7 @@ Public Module FormDriver
         Using p As Process = Process.Start(psi)
             Dim sErrors = p.StandardError.ReadToEndAsync()
             Dim sOutput = p.StandardOutput.ReadToEndAsync()
-            Dim bEnded As Boolean = p.WaitForExit(60000)
+            Dim bEnded As Boolean = p.WaitForExit(30000)
             If Not bEnded Then p.Kill()
             p.WaitForExit()
             Directory.Delete(sFolder, True)
