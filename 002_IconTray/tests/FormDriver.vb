@@ -97,6 +97,7 @@ Public Module FormDriver
         ' Windows open now are not ours to answer; a hidden one (a dialog shown again) is.
         Dim before As New HashSet(Of Form)(Application.OpenForms.Cast(Of Form)().Where(Function(f) f.Visible))
         Dim answered As New Dictionary(Of Form, Date)
+        Dim seenLast As Form = Nothing
         Dim timer As New Timer With {.Interval = 100}
         AddHandler timer.Tick,
             Sub()
@@ -104,7 +105,11 @@ Public Module FormDriver
                 ' entry) is answered again.
                 Dim dialog As Form = Application.OpenForms.Cast(Of Form)().LastOrDefault(Function(f) f.Modal AndAlso f.Visible AndAlso Not before.Contains(f) AndAlso
                     (Not answered.ContainsKey(f) OrElse (Now - answered(f)).TotalMilliseconds > 500))
-                If dialog Is Nothing Then Return
+                ' A window is answered at the second tick that finds it, when it is done showing.
+                If dialog Is Nothing OrElse dialog IsNot seenLast Then
+                    seenLast = dialog
+                    Return
+                End If
                 answered(dialog) = Now
                 Dim text As FieldInfo = dialog.GetType().GetField("msgbox_text", Flags)
                 Seen.Add(dialog.Text & "|" & If(text IsNot Nothing, text.GetValue(dialog), String.Join("|", All(Of Label)(dialog).Select(Function(l) l.Text))))
