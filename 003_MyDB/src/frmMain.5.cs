@@ -224,6 +224,8 @@ namespace MyDB
         // The table's column widths and each column's own look.
         private void ApplyColumnLook()
         {
+            // The headings' height follows their font (Mono's grid does not size them itself).
+            userDataGridView.ColumnHeadersHeight = (userDataGridView.ColumnHeadersDefaultCellStyle.Font ?? userDataGridView.Font).Height + 9;
             string[] sWidths = ((string)hshCFGItems["Column Widths " + sTableName] ?? "").Split(',');
             foreach (DataGridViewColumn column in userDataGridView.Columns)
             {
@@ -261,7 +263,8 @@ namespace MyDB
 
         private void setColumnFontToolStripMenuItem_Click(object sender, EventArgs e)
         {
-            ChooseFont(userDataGridView.ColumnHeadersDefaultCellStyle, "Column Headings");
+            if (ChooseFont(userDataGridView.ColumnHeadersDefaultCellStyle, "Column Headings"))
+                ApplyColumnLook();
         }
 
         private void setColumnHeadingsColorToolStripMenuItem_Click(object sender, EventArgs e)

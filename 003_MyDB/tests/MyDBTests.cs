@@ -567,6 +567,7 @@ public class MyDBTests
         DataGridView grid = Grid(form);
         Assert.Equal(-65536, grid.RowsDefaultCellStyle.BackColor.ToArgb());
         Assert.Equal("DejaVu Serif", grid.ColumnHeadersDefaultCellStyle.Font.Name);
+        Assert.True(grid.ColumnHeadersHeight > grid.ColumnHeadersDefaultCellStyle.Font.Height);
 
         Answer("OK", "OK", "OK", "OK");
         Click(form, "setColumnFontToolStripMenuItem");
