@@ -51,11 +51,6 @@ static class FormDriver
         Timer timer = new Timer { Interval = 100 };
         timer.Tick += delegate
         {
-            if (next == answers.Length)
-            {
-                timer.Stop();
-                return;
-            }
             // Only the window on top is answered, and only by an answer that fits it (a box to
             // type in, a button of that name): until then it waits, as a window it opens may be
             // the one meant.
@@ -76,24 +71,17 @@ static class FormDriver
             // Once closed it may be shown again (a common dialog is one form), to be answered anew.
             dialog.VisibleChanged += delegate { if (!dialog.Visible) known.Remove(dialog); };
             Seen.Add(dialog.Text + "|" + MessageOf(dialog));
-            next++;
-            // The answer runs after this tick, so a window that it opens is answered in turn. A
-            // button that cannot be pressed yet (its window still busy showing) is tried again.
-            Button button = answer == "Close" ? null : answer.StartsWith("=") ? (Button)dialog.AcceptButton : (Button)target;
-            if (answer.StartsWith("=")) target.Text = answer.Substring(1);
-            dialog.BeginInvoke(new MethodInvoker(delegate
+            if (++next == answers.Length) timer.Stop();
+            // The answer runs after this tick, so a window that it opens is answered in turn.
+            if (answer == "Close")
+                dialog.BeginInvoke(new MethodInvoker(dialog.Close));
+            else if (answer.StartsWith("="))
             {
-                if (button == null)
-                    dialog.Close();
-                else if (button.CanSelect)
-                    button.PerformClick();
-                else
-                {
-                    known.Remove(dialog);
-                    Seen.RemoveAt(Seen.Count - 1);
-                    next--;
-                }
-            }));
+                target.Text = answer.Substring(1);
+                dialog.BeginInvoke(new MethodInvoker(dialog.AcceptButton.PerformClick));
+            }
+            else
+                dialog.BeginInvoke(new MethodInvoker(((Button)target).PerformClick));
         };
         timer.Start();
     }

@@ -232,7 +232,7 @@ namespace MyDB
                 if (column.Index < sWidths.Length && sWidths[column.Index] != "")
                     column.Width = Convert.ToInt32(sWidths[column.Index]);
                 column.DefaultCellStyle = new DataGridViewCellStyle();
-                ApplyStyle(column.DefaultCellStyle, "Column " + sTableName + "." + column.Name);
+                ApplyStyle(column.DefaultCellStyle, ColumnKey(column));
             }
             bLoadingPage = false;
         }
@@ -288,27 +288,29 @@ namespace MyDB
             return userDataGridView.SelectedCells.Cast<DataGridViewCell>().Select(c => c.OwningColumn).Distinct();
         }
 
-        private void setColumnsFontColorToolStripMenuItem_Click(object sender, EventArgs e)
+        // The settings key of a column's own look.
+        private string ColumnKey(DataGridViewColumn column) => "Column " + sTableName + "." + column.Name;
+
+        // The look chosen for the first selected column (its named settings) goes to them all.
+        private void SetSelectedColumnsLook(Func<DataGridViewCellStyle, string, bool> choose, params string[] sSettings)
         {
             DataGridViewColumn[] columns = SelectedColumns().ToArray();
-            if (columns.Length == 0 || !ChooseFont(columns[0].DefaultCellStyle, "Column " + sTableName + "." + columns[0].Name))
+            if (columns.Length == 0 || !choose(columns[0].DefaultCellStyle, ColumnKey(columns[0])))
                 return;
             foreach (DataGridViewColumn column in columns)
-            {
-                hshCFGItems["Column " + sTableName + "." + column.Name + " Font"] = hshCFGItems["Column " + sTableName + "." + columns[0].Name + " Font"];
-                hshCFGItems["Column " + sTableName + "." + column.Name + " Color"] = hshCFGItems["Column " + sTableName + "." + columns[0].Name + " Color"];
-            }
+                foreach (string sSetting in sSettings)
+                    hshCFGItems[ColumnKey(column) + sSetting] = hshCFGItems[ColumnKey(columns[0]) + sSetting];
             ApplyColumnLook();
+        }
+
+        private void setColumnsFontColorToolStripMenuItem_Click(object sender, EventArgs e)
+        {
+            SetSelectedColumnsLook(ChooseFont, " Font", " Color");
         }
 
         private void setColumnsBackgroundColorToolStripMenuItem_Click(object sender, EventArgs e)
         {
-            DataGridViewColumn[] columns = SelectedColumns().ToArray();
-            if (columns.Length == 0 || !ChooseColor(columns[0].DefaultCellStyle, "Column " + sTableName + "." + columns[0].Name))
-                return;
-            foreach (DataGridViewColumn column in columns)
-                hshCFGItems["Column " + sTableName + "." + column.Name + " Background Color"] = hshCFGItems["Column " + sTableName + "." + columns[0].Name + " Background Color"];
-            ApplyColumnLook();
+            SetSelectedColumnsLook(ChooseColor, " Background Color");
         }
 
         private void userDataGridView_ColumnWidthChanged(object sender, DataGridViewColumnEventArgs e)

@@ -212,7 +212,7 @@ namespace System.Data.OleDb
             using (OleDbConnection connection = new OleDbConnection(connectionString))
             {
                 connection.Open();
-                using (SqliteCommand command = new OleDbCommand(selectCommandText, connection).Sqlite(OleDbCommand.Translate(selectCommandText)))
+                using (SqliteCommand command = new SqliteCommand(OleDbCommand.Translate(selectCommandText), connection.Sqlite))
                 using (SqliteDataReader reader = command.ExecuteReader())
                 {
                     Type[] types = new Type[reader.FieldCount];
