@@ -6,7 +6,7 @@ using System.Windows.Forms;
 namespace TurboBrowser
 {
     /// <summary>
-    /// Builds a folder tree: one root node a drive, child folders read when a node is first
+    /// Builds a folder tree anew: one root node a drive, child folders read when a node is first
     /// expanded. A node that may have children gets a placeholder child with empty text. A folder
     /// node's Tag is its full path (the tree's tooltip); a file node's Tag is "File".
     /// </summary>
@@ -14,6 +14,7 @@ namespace TurboBrowser
     {
         public void CreateTree(TreeView treeView)
         {
+            treeView.Nodes.Clear();
             foreach (DriveInfo drive in DriveInfo.GetDrives().Where(d => d.IsReady && (d.DriveType == DriveType.Fixed || d.DriveType == DriveType.Removable || d.DriveType == DriveType.CDRom || d.DriveType == DriveType.Network)))
             {
                 // The root folder is named "/.\", shaped like "C:\", so that the

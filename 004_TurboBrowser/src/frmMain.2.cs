@@ -182,6 +182,7 @@ namespace TurboBrowser {
             if ((bRegister == false) && (nNumDaysLeft < 0)) {
                 disableFolderMonitoringToolStripMenuItem.Checked = true;
                 disableFolderMonitoringToolStripMenuItem.Enabled = false;
+                bDisableFolderMonitoring = true;
             } else {
                 disableFolderMonitoringToolStripMenuItem.Checked = bDisableFolderMonitoring;
             }

@@ -756,7 +756,7 @@ namespace TurboBrowser
             TypeConverter typeConverter = TypeDescriptor.GetConverter(typeof(System.Drawing.FontStyle));
             UPCHFontStyle = (FontStyle)typeConverter.ConvertFromString(sUPCHFontstyle);
             fontDialog1.Color = System.Drawing.Color.FromArgb(Convert.ToInt32(sUPCHFontColor));
-            fontDialog1.Font = new System.Drawing.Font(sUPFontName, fUPFontSize, UPCHFontStyle, GraphicsUnit.Point);
+            fontDialog1.Font = new System.Drawing.Font(sUPCHFontName, fUPCHFontSize, UPCHFontStyle, GraphicsUnit.Point);
             if (fontDialog1.ShowDialog() == DialogResult.OK)
             {
                 sUPCHFontName = fontDialog1.Font.Name;
@@ -782,7 +782,7 @@ namespace TurboBrowser
             LPCHFontStyle = (FontStyle)typeConverter.ConvertFromString(sLPCHFontstyle);
 
             fontDialog1.Color = System.Drawing.Color.FromArgb(Convert.ToInt32(sLPCHFontColor));
-            fontDialog1.Font = new System.Drawing.Font(sLPFontName, fLPFontSize, LPCHFontStyle, GraphicsUnit.Point);
+            fontDialog1.Font = new System.Drawing.Font(sLPCHFontName, fLPCHFontSize, LPCHFontStyle, GraphicsUnit.Point);
             if (fontDialog1.ShowDialog() == DialogResult.OK)
             {
                 sLPCHFontName = fontDialog1.Font.Name;

@@ -108,8 +108,9 @@ namespace TurboBrowser
         {
             if (bDisableFolderMonitoring)
             {
-                // This path returns before fwatcher is touched, so it only clears the label.
+                // Disabled, the watcher raises no more alerts until monitoring is enabled again.
                 toolStripLabel2.Text = null;
+                fwatcher.EnableRaisingEvents = false;
                 return;
             }
 
@@ -237,6 +238,7 @@ namespace TurboBrowser
         private void toolStripMenuItem63_Click(object sender, EventArgs e)
         {
             ZipFiles(toolStripStatusLabel1.Text, dataGridView1, true);
+            bCancel = false;
         }
 
         private void toolStripMenuItem64_Click(object sender, EventArgs e)
@@ -255,12 +257,18 @@ namespace TurboBrowser
 
         private void toolStripMenuItem65_Click(object sender, EventArgs e)
         {
-            ZipFiles(toolStripStatusLabel2.Text, dataGridView2, false);
+            ZipFiles(toolStripStatusLabel2.Text, dataGridView2, true);
+            bCancel = false;
         }
 
         private void toolStripMenuItem66_Click(object sender, EventArgs e)
         {
             ZipFiles(toolStripStatusLabel2.Text, dataGridView2, false);
+            if (bCancel)
+            {
+                bCancel = false;
+                return;
+            }
             RefreshBrowser();
         }
 

@@ -124,7 +124,6 @@ namespace TurboBrowser
         private System.Windows.Forms.ToolStripMenuItem renameFilesBasedOnDateTimeToolStripMenuItem;
         private System.Windows.Forms.ToolStripMenuItem upperPaneBackgroundColorToolStripMenuItem;
         private System.Windows.Forms.ToolStripMenuItem toolStripMenuItem1;
-        private System.Windows.Forms.ToolStripMenuItem toolStripMenuItem2;
         private System.Windows.Forms.ToolStripMenuItem toolStripMenuItem3;
         private System.Windows.Forms.ToolStripMenuItem toolStripMenuItem4;
         private System.Windows.Forms.ToolStripMenuItem toolStripMenuItem5;
@@ -172,16 +171,9 @@ namespace TurboBrowser
         private System.Windows.Forms.ToolStripMenuItem toolStripMenuItem47;
         private System.Windows.Forms.ToolStripMenuItem toolStripMenuItem48;
         private System.Windows.Forms.ToolStripMenuItem toolStripMenuItem49;
-        private System.Windows.Forms.ToolStripMenuItem toolStripMenuItem50;
         private System.Windows.Forms.ToolStripMenuItem toolStripMenuItem51;
         private System.Windows.Forms.ToolStripMenuItem toolStripMenuItem52;
         private System.Windows.Forms.ToolStripMenuItem toolStripMenuItem53;
-        private System.Windows.Forms.ToolStripMenuItem toolStripMenuItem54;
-        private System.Windows.Forms.ToolStripMenuItem toolStripMenuItem55;
-        private System.Windows.Forms.ToolStripMenuItem toolStripMenuItem56;
-        private System.Windows.Forms.ToolStripMenuItem toolStripMenuItem57;
-        private System.Windows.Forms.ToolStripMenuItem toolStripMenuItem58;
-        private System.Windows.Forms.ToolStripMenuItem toolStripMenuItem59;
         private System.Windows.Forms.ToolStripMenuItem toolStripMenuItem60;
         private System.Windows.Forms.ToolStripMenuItem toolStripMenuItem61;
         private System.Windows.Forms.ToolStripMenuItem toolStripMenuItem62;
@@ -326,7 +318,6 @@ namespace TurboBrowser
             this.renameFilesBasedOnDateTimeToolStripMenuItem = new System.Windows.Forms.ToolStripMenuItem();
             this.upperPaneBackgroundColorToolStripMenuItem = new System.Windows.Forms.ToolStripMenuItem();
             this.toolStripMenuItem1 = new System.Windows.Forms.ToolStripMenuItem();
-            this.toolStripMenuItem2 = new System.Windows.Forms.ToolStripMenuItem();
             this.toolStripMenuItem3 = new System.Windows.Forms.ToolStripMenuItem();
             this.toolStripMenuItem4 = new System.Windows.Forms.ToolStripMenuItem();
             this.toolStripMenuItem5 = new System.Windows.Forms.ToolStripMenuItem();
@@ -374,16 +365,9 @@ namespace TurboBrowser
             this.toolStripMenuItem47 = new System.Windows.Forms.ToolStripMenuItem();
             this.toolStripMenuItem48 = new System.Windows.Forms.ToolStripMenuItem();
             this.toolStripMenuItem49 = new System.Windows.Forms.ToolStripMenuItem();
-            this.toolStripMenuItem50 = new System.Windows.Forms.ToolStripMenuItem();
             this.toolStripMenuItem51 = new System.Windows.Forms.ToolStripMenuItem();
             this.toolStripMenuItem52 = new System.Windows.Forms.ToolStripMenuItem();
             this.toolStripMenuItem53 = new System.Windows.Forms.ToolStripMenuItem();
-            this.toolStripMenuItem54 = new System.Windows.Forms.ToolStripMenuItem();
-            this.toolStripMenuItem55 = new System.Windows.Forms.ToolStripMenuItem();
-            this.toolStripMenuItem56 = new System.Windows.Forms.ToolStripMenuItem();
-            this.toolStripMenuItem57 = new System.Windows.Forms.ToolStripMenuItem();
-            this.toolStripMenuItem58 = new System.Windows.Forms.ToolStripMenuItem();
-            this.toolStripMenuItem59 = new System.Windows.Forms.ToolStripMenuItem();
             this.toolStripMenuItem60 = new System.Windows.Forms.ToolStripMenuItem();
             this.toolStripMenuItem61 = new System.Windows.Forms.ToolStripMenuItem();
             this.toolStripMenuItem62 = new System.Windows.Forms.ToolStripMenuItem();
@@ -480,11 +464,11 @@ namespace TurboBrowser
             this.disconnectToolStripMenuItem1.Text = "Disconnect";
             this.driveToEjectToolStripMenuItem.Text = "Drive To Eject";
             this.exitToolStripMenuItem1.Text = "Exit";
-            this.exitToolStripMenuItemExit.Text = "Exit Tool Strip Menu Item Exit";
+            this.exitToolStripMenuItemExit.Text = "Exit";
             this.formatDriveToolStripMenuItem.Text = "Format Drive";
             this.formatDriveToolStripMenuItem1.Text = "Format Drive";
             this.getFolderSizeIncludingAllSubFoldersToolStripMenuItem.Text = "Get Folder Size Including All Sub Folders";
-            this.getFolderSizetoolStripStatusLabel1TexttrueToolStripMenuItem.Text = "Get Folder Sizetool Strip Status Label1Texttrue";
+            this.getFolderSizetoolStripStatusLabel1TexttrueToolStripMenuItem.Text = "Get Folder Size Including All Sub Folders";
             this.mapNetworkDriveToolStripMenuItem.Text = "Map Network Drive";
             this.openCommandWindowHereToolStripMenuItem.Text = "Open Command Window Here";
             this.openCommandWindowHereToolStripMenuItem1.Text = "Open Command Window Here";
@@ -495,18 +479,11 @@ namespace TurboBrowser
             this.renameFilesBasedOnDateTimeToolStripMenuItem.Text = "Rename Files Based On Date Time";
             this.upperPaneBackgroundColorToolStripMenuItem.Text = "Upper Pane Background Color";
             this.toolStripMenuItem1.Text = "Copy Folder To Lower Pane";
-            this.toolStripMenuItem2.Text = "Item 2";
             this.toolStripMenuItem3.Text = "Set File Date/Time";
             this.toolStripMenuItem4.Text = "Rename To Date/Time";
             this.toolStripMenuItem5.Text = "Set File Date/Time";
             this.toolStripMenuItem6.Text = "Rename To Date/Time";
             this.toolStripMenuItem7.Text = "Copy Folder To Upper Pane";
-            this.toolStripMenuItem8.Text = "Item 8";
-            this.toolStripMenuItem9.Text = "Item 9";
-            this.toolStripMenuItem10.Text = "Item 10";
-            this.toolStripMenuItem11.Text = "Item 11";
-            this.toolStripMenuItem12.Text = "Item 12";
-            this.toolStripMenuItem13.Text = "Item 13";
             this.toolStripMenuItem14.Text = "Desktop Shortcut";
             this.toolStripMenuItem15.Text = "Desktop Shortcut";
             this.toolStripMenuItem16.Text = "Rename";
@@ -514,12 +491,6 @@ namespace TurboBrowser
             this.toolStripMenuItem18.Text = "New Folder";
             this.toolStripMenuItem19.Text = "New Folder";
             this.toolStripMenuItem20.Text = "Folder To Monitor...";
-            this.toolStripMenuItem21.Text = "Item 21";
-            this.toolStripMenuItem22.Text = "Item 22";
-            this.toolStripMenuItem23.Text = "Item 23";
-            this.toolStripMenuItem24.Text = "Item 24";
-            this.toolStripMenuItem25.Text = "Item 25";
-            this.toolStripMenuItem26.Text = "Item 26";
             this.toolStripMenuItem27.Text = "New File";
             this.toolStripMenuItem28.Text = "New File";
             this.toolStripMenuItem29.Text = "New Shortcut Here";
@@ -543,16 +514,9 @@ namespace TurboBrowser
             this.toolStripMenuItem47.Text = "Rename Folder";
             this.toolStripMenuItem48.Text = "Move Folder To Lower Pane";
             this.toolStripMenuItem49.Text = "Move Folder To Upper Pane";
-            this.toolStripMenuItem50.Text = "Item 50";
             this.toolStripMenuItem51.Text = "Help";
             this.toolStripMenuItem52.Text = "Web Site";
             this.toolStripMenuItem53.Text = "Register";
-            this.toolStripMenuItem54.Text = "Item 54";
-            this.toolStripMenuItem55.Text = "Item 55";
-            this.toolStripMenuItem56.Text = "Item 56";
-            this.toolStripMenuItem57.Text = "Item 57";
-            this.toolStripMenuItem58.Text = "Item 58";
-            this.toolStripMenuItem59.Text = "Item 59";
             this.toolStripMenuItem60.Text = "Alert On Create";
             this.toolStripMenuItem60.CheckOnClick = true;
             this.toolStripMenuItem61.Text = "Alert On Delete";
@@ -592,17 +556,17 @@ namespace TurboBrowser
             this.lowerSortToolStripMenuItem.DropDownItems.AddRange(new System.Windows.Forms.ToolStripItem[] { this.noSortingToolStripMenuItem2, this.nameToolStripMenuItem2, this.sizeToolStripMenuItem2, this.dateToolStripMenuItem2, this.typeToolStripMenuItem2, this.ascendingToolStripMenuItem2, this.descendingToolStripMenuItem2 });
             this.optionsToolStripMenuItem.DropDownItems.AddRange(new System.Windows.Forms.ToolStripItem[] { this.onToolStripMenuItem, this.offToolStripMenuItem, this.showFilesInTreeViewToolStripMenuItem, this.showFileSizeInBytesToolStripMenuItem, this.moveDeletedFilesToTheRecycleBinToolStripMenuItem, this.displayDeleteConfirmationDialogToolStripMenuItem, this.allowFolderDragDropToolStripMenuItem, this.showElapsedTimeAfterCopyingFilesToolStripMenuItem, this.useBuiltInImageViewerToolStripMenuItem, this.renameFilesBasedOnDateTimeToolStripMenuItem, this.driveToEjectToolStripMenuItem });
             this.preferencesToolStripMenuItem.DropDownItems.AddRange(new System.Windows.Forms.ToolStripItem[] { this.upperPaneBackgroundColorToolStripMenuItem, this.toolStripMenuItem37, this.toolStripMenuItem38, this.toolStripMenuItem39, this.toolStripMenuItem40, this.toolStripMenuItem41, this.toolStripMenuItem42, this.toolStripMenuItem43, this.toolStripMenuItem44, this.toolStripMenuItem45 });
-            this.monitorToolStripMenuItem.DropDownItems.AddRange(new System.Windows.Forms.ToolStripItem[] { this.toolStripMenuItem20, this.toolStripMenuItem60, this.toolStripMenuItem61, this.toolStripMenuItem62, this.disableFolderMonitoringToolStripMenuItem, this.toolStripMenuItem8, this.toolStripMenuItem9, this.toolStripMenuItem10, this.toolStripMenuItem21, this.toolStripMenuItem22, this.toolStripMenuItem23, this.toolStripMenuItem24, this.toolStripMenuItem25, this.toolStripMenuItem26 });
+            this.monitorToolStripMenuItem.DropDownItems.AddRange(new System.Windows.Forms.ToolStripItem[] { this.toolStripMenuItem20, this.toolStripMenuItem60, this.toolStripMenuItem61, this.toolStripMenuItem62, this.disableFolderMonitoringToolStripMenuItem });
             this.toolsToolStripMenuItem.DropDownItems.AddRange(new System.Windows.Forms.ToolStripItem[] { this.toolStripMenuItem71, this.toolStripMenuItem72, this.toolStripMenuItem73, this.toolStripMenuItem74, this.toolStripMenuItem75, this.toolStripMenuItem76, this.toolStripMenuItem77, this.desktopIconsSettingToolStripMenuItem, this.mapNetworkDriveToolStripMenuItem });
             this.helpToolStripMenuItem.DropDownItems.AddRange(new System.Windows.Forms.ToolStripItem[] { this.contentsToolStripMenuItem, this.toolStripMenuItem51, this.toolStripMenuItem52, this.toolStripMenuItem53, this.aboutToolStripMenuItem, this.exitToolStripMenuItem1 });
             this.menuStrip1.Items.AddRange(new System.Windows.Forms.ToolStripItem[] { this.fileToolStripMenuItem, this.upperSortToolStripMenuItem, this.lowerSortToolStripMenuItem, this.optionsToolStripMenuItem, this.preferencesToolStripMenuItem, this.monitorToolStripMenuItem, this.toolsToolStripMenuItem, this.helpToolStripMenuItem });
-            this.contextMenuStripGrid1.Items.AddRange(new System.Windows.Forms.ToolStripItem[] { this.toolStripMenuItem3, this.toolStripMenuItem4, this.toolStripMenuItem14, this.toolStripMenuItem16, this.toolStripMenuItem27, this.toolStripMenuItem29, this.toolStripMenuItem31, this.toolStripMenuItem35, this.toolStripMenuItem63, this.toolStripMenuItem64, this.toolStripMenuItem67, this.toolStripMenuItem69, this.toolStripMenuItem78, this.deleteToolStripMenuItem, this.copyToLowerFolderToolStripMenuItem, this.propertiesToolStripMenuItem, this.toolStripMenuItem11 });
+            this.contextMenuStripGrid1.Items.AddRange(new System.Windows.Forms.ToolStripItem[] { this.toolStripMenuItem3, this.toolStripMenuItem4, this.toolStripMenuItem14, this.toolStripMenuItem16, this.toolStripMenuItem27, this.toolStripMenuItem29, this.toolStripMenuItem31, this.toolStripMenuItem35, this.toolStripMenuItem63, this.toolStripMenuItem64, this.toolStripMenuItem67, this.toolStripMenuItem69, this.toolStripMenuItem78, this.deleteToolStripMenuItem, this.copyToLowerFolderToolStripMenuItem, this.propertiesToolStripMenuItem });
             this.dataGridView1.ContextMenuStrip = this.contextMenuStripGrid1;
-            this.contextMenuStripGrid2.Items.AddRange(new System.Windows.Forms.ToolStripItem[] { this.toolStripMenuItem5, this.toolStripMenuItem6, this.toolStripMenuItem15, this.toolStripMenuItem17, this.toolStripMenuItem28, this.toolStripMenuItem30, this.toolStripMenuItem32, this.toolStripMenuItem36, this.toolStripMenuItem65, this.toolStripMenuItem66, this.toolStripMenuItem68, this.toolStripMenuItem70, this.toolStripMenuItem79, this.deleteToolStripMenuItem2, this.copyToUpperFolderToolStripMenuItem, this.propertiesToolStripMenuItem2, this.toolStripMenuItem12, this.toolStripMenuItem13 });
+            this.contextMenuStripGrid2.Items.AddRange(new System.Windows.Forms.ToolStripItem[] { this.toolStripMenuItem5, this.toolStripMenuItem6, this.toolStripMenuItem15, this.toolStripMenuItem17, this.toolStripMenuItem28, this.toolStripMenuItem30, this.toolStripMenuItem32, this.toolStripMenuItem36, this.toolStripMenuItem65, this.toolStripMenuItem66, this.toolStripMenuItem68, this.toolStripMenuItem70, this.toolStripMenuItem79, this.deleteToolStripMenuItem2, this.copyToUpperFolderToolStripMenuItem, this.propertiesToolStripMenuItem2 });
             this.dataGridView2.ContextMenuStrip = this.contextMenuStripGrid2;
-            this.contextMenuStripTree1.Items.AddRange(new System.Windows.Forms.ToolStripItem[] { this.toolStripMenuItem1, this.toolStripMenuItem18, this.toolStripMenuItem33, this.toolStripMenuItem46, this.toolStripMenuItem48, this.toolStripMenuItem80, this.removeCurrentFolderIncludingAllSubFoldersToolStripMenuItem, this.getFolderSizeToolStripMenuItem, this.getFolderSizetoolStripStatusLabel1TexttrueToolStripMenuItem, this.openCommandWindowHereToolStripMenuItem, this.disconnectToolStripMenuItem, this.formatDriveToolStripMenuItem, this.ejectDriveToolStripMenuItem1, this.closeDriveToolStripMenuItem1, this.toolStripMenuItem2, this.toolStripMenuItem50 });
+            this.contextMenuStripTree1.Items.AddRange(new System.Windows.Forms.ToolStripItem[] { this.toolStripMenuItem1, this.toolStripMenuItem18, this.toolStripMenuItem33, this.toolStripMenuItem46, this.toolStripMenuItem48, this.toolStripMenuItem80, this.removeCurrentFolderIncludingAllSubFoldersToolStripMenuItem, this.getFolderSizeToolStripMenuItem, this.getFolderSizetoolStripStatusLabel1TexttrueToolStripMenuItem, this.openCommandWindowHereToolStripMenuItem, this.disconnectToolStripMenuItem, this.formatDriveToolStripMenuItem, this.ejectDriveToolStripMenuItem1, this.closeDriveToolStripMenuItem1 });
             this.treeView1.ContextMenuStrip = this.contextMenuStripTree1;
-            this.contextMenuStripTree2.Items.AddRange(new System.Windows.Forms.ToolStripItem[] { this.toolStripMenuItem7, this.toolStripMenuItem19, this.toolStripMenuItem34, this.toolStripMenuItem47, this.toolStripMenuItem49, this.toolStripMenuItem81, this.removeCurrentFolderIncludingAllSubFoldersToolStripMenuItem1, this.getFolderSizeToolStripMenuItem1, this.getFolderSizeIncludingAllSubFoldersToolStripMenuItem, this.openCommandWindowHereToolStripMenuItem1, this.disconnectToolStripMenuItem1, this.formatDriveToolStripMenuItem1, this.ejectDriveToolStripMenuItem2, this.closeDriveToolStripMenuItem2, this.toolStripMenuItem54, this.toolStripMenuItem55, this.toolStripMenuItem56, this.toolStripMenuItem57, this.toolStripMenuItem58, this.toolStripMenuItem59 });
+            this.contextMenuStripTree2.Items.AddRange(new System.Windows.Forms.ToolStripItem[] { this.toolStripMenuItem7, this.toolStripMenuItem19, this.toolStripMenuItem34, this.toolStripMenuItem47, this.toolStripMenuItem49, this.toolStripMenuItem81, this.removeCurrentFolderIncludingAllSubFoldersToolStripMenuItem1, this.getFolderSizeToolStripMenuItem1, this.getFolderSizeIncludingAllSubFoldersToolStripMenuItem, this.openCommandWindowHereToolStripMenuItem1, this.disconnectToolStripMenuItem1, this.formatDriveToolStripMenuItem1, this.ejectDriveToolStripMenuItem2, this.closeDriveToolStripMenuItem2 });
             this.treeView2.ContextMenuStrip = this.contextMenuStripTree2;
             this.toolStripButton1.Text = "Empty Recycle Bin";
             this.toolStripButton2.Text = "Recycle Bin";
@@ -622,6 +586,8 @@ namespace TurboBrowser
             this.toolStripEnterRegCode.Text = "Register";
             this.exitToolStripButton.Text = "Quit";
             this.toolStripTextBox1.Text = "1000";
+            // The tool bar wraps its items, so the file spec boxes and the monitoring alert show on the window.
+            this.toolStrip1.LayoutStyle = System.Windows.Forms.ToolStripLayoutStyle.Flow;
             this.toolStrip1.Items.AddRange(new System.Windows.Forms.ToolStripItem[] { this.toolStripButton1, this.toolStripButton2, this.toolStripButton3, this.toolStripButton4, this.toolStripButton5, this.toolStripButton6, this.toolStripButton7, this.toolStripButton8, this.toolStripButton9, this.toolStripButton10, this.toolStripButton11, this.toolStripButton12, this.toolStripButton13, this.EjectDrive, this.CloseDrive, this.toolStripEnterRegCode, this.exitToolStripButton, this.toolStripTextBox1, this.cboFileSpec1, this.cboFileSpec2, this.toolStripLabel2 });
             this.statusStrip1.Items.AddRange(new System.Windows.Forms.ToolStripItem[] { this.toolStripStatusLabel, this.toolStripProgressBar2 });
             this.statusStrip3.Items.AddRange(new System.Windows.Forms.ToolStripItem[] { this.toolStripStatusLabel1, this.toolStripStatusLabel3 });
@@ -636,6 +602,11 @@ namespace TurboBrowser
             this.dataGridView2.ReadOnly = true;
             this.dataGridView2.AllowUserToAddRows = false;
             this.dataGridView2.RowHeadersVisible = false;
+            this.dataGridView1.FontChanged += this.dataGridView_FontChanged;
+            this.dataGridView2.FontChanged += this.dataGridView_FontChanged;
+            // The folder tooltips show also while the window is not the active one (under Xvfb without
+            // a window manager none is).
+            this.toolTip1.ShowAlways = true;
             this.treeView1.Dock = System.Windows.Forms.DockStyle.Fill;
             this.treeView1.PathSeparator = "\\";
             this.treeView2.Dock = System.Windows.Forms.DockStyle.Fill;
@@ -842,13 +813,13 @@ namespace TurboBrowser
             this.treeView1.KeyUp += this.treeView1_KeyUp;
             this.treeView1.MouseMove += this.treeView1_MouseMove;
             this.treeView1.NodeMouseClick += this.treeView1_NodeMouseClick;
-            this.treeView1.NodeMouseClick += this.treeView1_NodeMouseClick;
             this.treeView1.NodeMouseDoubleClick += this.treeView1_NodeMouseDoubleClick;
             this.treeView2.AfterCollapse += this.treeView2_AfterCollapse;
             this.treeView2.AfterExpand += this.treeView2_AfterExpand;
             this.treeView2.BeforeExpand += this.treeView2_BeforeExpand;
             this.treeView2.KeyDown += this.treeView2_KeyDown;
             this.treeView2.KeyUp += this.treeView2_KeyUp;
+            this.treeView2.MouseMove += this.treeView2_MouseMove;
             this.treeView2.NodeMouseClick += this.treeView2_NodeMouseClick;
             this.treeView2.NodeMouseDoubleClick += this.treeView2_NodeMouseDoubleClick;
             this.typeToolStripMenuItem1.Click += this.typeToolStripMenuItem1_Click;
@@ -857,6 +828,16 @@ namespace TurboBrowser
             this.useBuiltInImageViewerToolStripMenuItem.Click += this.useBuiltInImageViewerToolStripMenuItem_Click;
             this.ResumeLayout(false);
             this.PerformLayout();
+        }
+
+        // Mono's grid keeps its rows' font and height when the grid's font is set: both follow the
+        // chosen pane font here.
+        private void dataGridView_FontChanged(object sender, System.EventArgs e)
+        {
+            System.Windows.Forms.DataGridView grid = (System.Windows.Forms.DataGridView)sender;
+            grid.DefaultCellStyle.Font = grid.Font;
+            grid.RowTemplate.Height = grid.Font.Height + 9;
+            foreach (System.Windows.Forms.DataGridViewRow row in grid.Rows) row.Height = grid.RowTemplate.Height;
         }
     }
 }

@@ -11,7 +11,10 @@ namespace TurboBrowser
 
         public frmYesNoYesToAllAbort()
         {
-            lblMessage.SetBounds(10, 10, 410, 60);
+            // The message grows to its text (the two files' details), and the buttons stay below it.
+            lblMessage.Location = new System.Drawing.Point(10, 10);
+            lblMessage.AutoSize = true;
+            lblMessage.MaximumSize = new System.Drawing.Size(410, 0);
             Controls.Add(lblMessage);
             string[] answers = { "Yes", "YesToAll", "No", "Abort" };
             string[] captions = { "Yes", "Yes to All", "No", "Abort" };
@@ -23,6 +26,11 @@ namespace TurboBrowser
                 Controls.Add(btn);
             }
             ClientSize = new System.Drawing.Size(430, 115);
+            Load += delegate
+            {
+                foreach (Control c in Controls) if (c is Button) c.Top = Math.Max(80, lblMessage.Bottom + 10);
+                ClientSize = new System.Drawing.Size(430, Math.Max(115, lblMessage.Bottom + 45));
+            };
             FormBorderStyle = FormBorderStyle.FixedDialog;
             StartPosition = FormStartPosition.CenterParent;
             Text = "Turbo Browser";

@@ -1,5 +1,6 @@
 using System;
 using System.Collections;
+using System.Collections.Generic;
 using System.IO;
 using System.Linq;
 using System.Runtime.CompilerServices;
@@ -81,7 +82,15 @@ public class TurboBrowserTests : IDisposable
         Assert.Equal(new[] { "a.txt", "b.dat", "c.txt" }, Names(Get<DataGridView>(form, "dataGridView1")).OrderBy(n => n));
         Assert.Equal(new[] { "a.txt" }, Names(Get<DataGridView>(form, "dataGridView2")));
         Assert.Equal("/.\\", Get<TreeView>(form, "treeView1").Nodes[0].Text);
+
+        // The menus show the captions of their jobs, none made of code names or numbers.
+        string[] captions = new[] { "menuStrip1", "contextMenuStripGrid1", "contextMenuStripGrid2", "contextMenuStripTree1", "contextMenuStripTree2" }
+            .SelectMany(menu => Captions(Get<ToolStrip>(form, menu).Items)).ToArray();
+        Assert.Empty(captions.Where(c => c.StartsWith("Item ") || c.Contains("Strip")));
     }
+
+    static IEnumerable<string> Captions(ToolStripItemCollection items) =>
+        items.OfType<ToolStripMenuItem>().SelectMany(item => new[] { item.Text }.Concat(Captions(item.DropDownItems)));
 
     [Fact]
     public void ExpandingAndSelectingAFolderListsItsFiles()
@@ -102,8 +111,9 @@ public class TurboBrowserTests : IDisposable
         string upper = MakeFolder("upper", 10, 20, 30);
         frmMain form = Start(upper, upper);
         ToolStripComboBox spec = Get<ToolStripComboBox>(form, "cboFileSpec1");
+        Assert.False(spec.IsOnOverflow || Get<ToolStripComboBox>(form, "cboFileSpec2").IsOnOverflow);
         spec.Text = "*.txt";
-        Call(form, "cboFileSpec1_KeyDown", spec, new KeyEventArgs(Keys.Enter));
+        Call(spec.ComboBox, "OnKeyDown", new KeyEventArgs(Keys.Enter));
 
         Assert.Equal(new[] { "a.txt", "c.txt" }, Names(Get<DataGridView>(form, "dataGridView1")).OrderBy(n => n));
         Assert.Contains("*.txt", spec.Items.Cast<object>());
@@ -163,8 +173,12 @@ public class TurboBrowserTests : IDisposable
         Get<ToolStripMenuItem>(form, "toolStripMenuItem78").PerformClick();
         Assert.Contains(Path.Combine(upper, "a.txt"), Names(grid));
 
+        // Split pane off and on again: each tree holds each root once.
+        int roots = Get<TreeView>(form, "treeView1").Nodes.Count;
         Get<ToolStripMenuItem>(form, "offToolStripMenuItem").PerformClick();
         Assert.False(Get<SplitContainer>(form, "splitContainer3").Visible);
+        Get<ToolStripMenuItem>(form, "onToolStripMenuItem").PerformClick();
+        Assert.Equal(new[] { roots, roots }, new[] { Get<TreeView>(form, "treeView1").Nodes.Count, Get<TreeView>(form, "treeView2").Nodes.Count });
     }
 
     [Fact]
@@ -206,25 +220,29 @@ public class TurboBrowserTests : IDisposable
     }
 
     [Fact]
-    public void FilesShownInTheTreeOpenAndFoldersShowTheirPathAsTooltip()
+    public void FilesShownInTheTreeOpenOnceAndFoldersInBothTreesShowTheirPathAsTooltip()
     {
         if (InProgramFolder()) return;
         string upper = MakeFolder("upper", 10);
-        string script = Path.Combine(upper, "run.sh");
-        File.WriteAllText(script, "#!/bin/sh\necho ran > \"" + upper + "/ran.txt\"\n");
-        System.Diagnostics.Process.Start("chmod", "+x \"" + script + "\"").WaitForExit();
+        string ran = Path.Combine(upper, "ran.txt");
+        Executable(upper, "run.sh", "echo ran >> \"" + ran + "\"");
         frmMain form = Start(upper, upper, "Show Files In Tree View", "True");
         TreeNode folder = SelectInUpperTree(form, upper);
-        TreeView tree = Get<TreeView>(form, "treeView1");
+        TreeView tree = Get<TreeView>(form, "treeView1"), tree2 = Get<TreeView>(form, "treeView2");
 
-        Call(form, "treeView1_MouseMove", tree, new MouseEventArgs(MouseButtons.None, 0, folder.Bounds.X + 2, folder.Bounds.Y + 2, 0));
+        Call(tree, "OnMouseMove", new MouseEventArgs(MouseButtons.None, 0, folder.Bounds.X + 2, folder.Bounds.Y + 2, 0));
         Assert.Equal(folder.Tag.ToString(), Get<ToolTip>(form, "toolTip1").GetToolTip(tree));
+        TreeNode root2 = tree2.Nodes[0];
+        Call(tree2, "OnMouseMove", new MouseEventArgs(MouseButtons.None, 0, root2.Bounds.X + 2, root2.Bounds.Y + 2, 0));
+        Assert.Equal(root2.Tag.ToString(), Get<ToolTip>(form, "toolTip1").GetToolTip(tree2));
 
         folder.Expand();
         TreeNode file = folder.Nodes.Cast<TreeNode>().Single(n => n.Text == "run.sh");
         Assert.Equal("File", file.Tag);
-        Call(form, "treeView1_NodeMouseClick", tree, new TreeNodeMouseClickEventArgs(file, MouseButtons.Left, 1, 0, 0));
-        Assert.True(WaitFor(() => File.Exists(Path.Combine(upper, "ran.txt"))));
+        Call(tree, "OnNodeMouseClick", new TreeNodeMouseClickEventArgs(file, MouseButtons.Left, 1, 0, 0));
+        Assert.True(WaitFor(() => File.Exists(ran)));
+        System.Threading.Thread.Sleep(1000);
+        Assert.Single(File.ReadAllLines(ran));
     }
 
     [Fact]
@@ -254,9 +272,20 @@ public class TurboBrowserTests : IDisposable
         DataGridView grid = Get<DataGridView>(form, "dataGridView1");
         Names(grid);
         grid.SelectAll();
-        Answer("No");
+        string message = null;
+        bool fits = false;
+        WhenShown<frmYesNoYesToAllAbort>(dialog =>
+        {
+            message = dialog.lblMessage.Text;
+            Button no = All<Button>(dialog).Single(b => b.Text == "No");
+            // The whole message, with both files' details, shows above the buttons.
+            fits = dialog.lblMessage.GetPreferredSize(new System.Drawing.Size(dialog.lblMessage.Width, 0)).Height <= dialog.lblMessage.Height
+                && dialog.lblMessage.Bottom <= no.Top && no.Bottom <= dialog.ClientSize.Height;
+            no.PerformClick();
+        });
         Get<ToolStripMenuItem>(form, "copyToLowerFolderToolStripMenuItem").PerformClick();
-        Assert.StartsWith("Turbo Browser|The lower folder already contains a file named \"a.txt\"", Seen.Single());
+        Assert.StartsWith("The lower folder already contains a file named \"a.txt\"", message);
+        Assert.True(fits);
         Assert.Equal(5, new FileInfo(Path.Combine(lower, "a.txt")).Length);
         Assert.Equal(20, new FileInfo(Path.Combine(lower, "b.dat")).Length);
 
@@ -289,6 +318,11 @@ public class TurboBrowserTests : IDisposable
         Assert.Equal(new[] { "b.dat", "c.txt" }, Directory.GetFiles(upper).Select(Path.GetFileName).OrderBy(n => n));
         Assert.StartsWith("Turbo Browser|\"b.dat\" is read-only.", Seen.Single());
 
+        // Emptying asks first, as the delete confirmation option is on.
+        Answer("No");
+        Get<ToolStripButton>(form, "toolStripButton1").PerformClick();
+        Assert.True(Directory.Exists(trash));
+        Answer("Yes");
         Get<ToolStripButton>(form, "toolStripButton1").PerformClick();
         Assert.False(Directory.Exists(trash));
         Get<ToolStripButton>(form, "toolStripButton2").PerformClick();
@@ -493,6 +527,16 @@ public class TurboBrowserTests : IDisposable
         Assert.True(Directory.Exists(Path.Combine(lower, "made")));
     }
 
+    // Lets two seconds of events (a folder watcher's, a timer's) reach the form.
+    static void Pump()
+    {
+        for (int i = 0; i < 20; i++)
+        {
+            Application.DoEvents();
+            System.Threading.Thread.Sleep(100);
+        }
+    }
+
     static string StandIns => File.Exists("stand-ins.log") ? File.ReadAllText("stand-ins.log") : "";
 
     [Fact]
@@ -504,12 +548,16 @@ public class TurboBrowserTests : IDisposable
         ToolStripLabel alert = Get<ToolStripLabel>(form, "toolStripLabel2");
         File.WriteAllText(Path.Combine(watched, "new.txt"), "12345");
         Assert.True(WaitFor(() => alert.Text.StartsWith("\"" + watched + "/new.txt\" [Created]")));
+        Assert.False(alert.IsOnOverflow);
         Answer("OK");
         Call(form, "toolStripLabel2_MouseDown", alert, new MouseEventArgs(MouseButtons.Right, 1, 0, 0, 0));
         Assert.StartsWith(watched + "/new.txt|", Seen.Single());
         Assert.Contains("Size: 5 bytes", Seen.Single());
 
+        // Disabled, and forced off after the trial, no file made is alerted.
         Get<ToolStripMenuItem>(form, "disableFolderMonitoringToolStripMenuItem").PerformClick();
+        File.WriteAllText(Path.Combine(watched, "unseen.txt"), "1");
+        Pump();
         Assert.Null(alert.Text);
         form.Close();
 
@@ -517,6 +565,10 @@ public class TurboBrowserTests : IDisposable
         form = Start(upper, upper, "Disable Folder Monitoring", "False");
         ToolStripMenuItem disable = Get<ToolStripMenuItem>(form, "disableFolderMonitoringToolStripMenuItem");
         Assert.True(disable.Checked && !disable.Enabled);
+        alert = Get<ToolStripLabel>(form, "toolStripLabel2");
+        File.WriteAllText(Path.Combine(watched, "after-trial.txt"), "1");
+        Pump();
+        Assert.Null(alert.Text);
     }
 
     [Fact]
@@ -537,27 +589,40 @@ public class TurboBrowserTests : IDisposable
     }
 
     [Fact]
-    public void ZippingMakesAnArchiveOrAddsToOneAndNeedsWinZip()
+    public void ZippingMakesAnArchiveOrAddsToOneAndNeedsWinZipWithoutStoppingLaterListingsAndCopies()
     {
         if (InProgramFolder()) return;
-        string upper = MakeFolder("upper", 10, 20), archive = Path.Combine(Application.StartupPath, "files.zip");
-        frmMain form = Start(upper, upper);
-        SelectOnly(Get<DataGridView>(form, "dataGridView1"), "a.txt");
+        string upper = MakeFolder("upper", 10, 20, 30), lower = MakeFolder("lower", 5, 6), archive = Path.Combine(Application.StartupPath, "files.zip");
+        frmMain form = Start(upper, lower);
+        DataGridView grid1 = Get<DataGridView>(form, "dataGridView1"), grid2 = Get<DataGridView>(form, "dataGridView2");
+        SelectOnly(grid1, "c.txt");
         Answer("=" + archive);
         Get<ToolStripMenuItem>(form, "toolStripMenuItem63").PerformClick();
-        Assert.True(WaitFor(() => File.Exists(archive) && File.ReadAllText(archive).Contains("a.txt")));
+        Assert.True(WaitFor(() => File.Exists(archive) && File.ReadAllText(archive).Contains("c.txt")));
 
-        SelectOnly(Get<DataGridView>(form, "dataGridView2"), "b.dat");
+        // A new archive from the lower pane replaces the one there; adding keeps what it holds.
+        SelectOnly(grid2, "b.dat");
         Answer("=" + archive, "OK");
         Get<ToolStripMenuItem>(form, "toolStripMenuItem65").PerformClick();
-        Assert.True(WaitFor(() => File.ReadAllText(archive).Contains("b.dat")));
-        Assert.Contains("a.txt", File.ReadAllText(archive));
+        Assert.True(WaitFor(() => File.Exists(archive) && File.ReadAllText(archive).Contains("b.dat")));
+        Assert.DoesNotContain("c.txt", File.ReadAllText(archive));
+        SelectOnly(grid2, "a.txt");
+        Answer("=" + archive, "OK");
+        Get<ToolStripMenuItem>(form, "toolStripMenuItem66").PerformClick();
+        Assert.True(WaitFor(() => File.ReadAllText(archive).Contains("a.txt")));
+        Assert.Contains("b.dat", File.ReadAllText(archive));
 
         const string winZip = "C:\\Program Files\\WinZip\\WZZIP.EXE";
         File.Delete(winZip);
         Answer("OK");
-        Get<ToolStripMenuItem>(form, "toolStripMenuItem63").PerformClick();
+        Get<ToolStripMenuItem>(form, "toolStripMenuItem65").PerformClick();
         Assert.Equal("WinZip Command Line Support Add-On Required|Missing " + winZip + "!", Seen.Last());
+        File.WriteAllText(Path.Combine(upper, "later.txt"), "1");
+        Get<ToolStripMenuItem>(form, "toolStripMenuItem78").PerformClick();
+        Assert.Contains("later.txt", Names(grid1));
+        SelectOnly(grid1, "c.txt");
+        Get<ToolStripMenuItem>(form, "copyToLowerFolderToolStripMenuItem").PerformClick();
+        Assert.True(File.Exists(Path.Combine(lower, "c.txt")));
     }
 
     [Fact]
@@ -649,9 +714,17 @@ public class TurboBrowserTests : IDisposable
     {
         if (InProgramFolder()) return;
         string upper = MakeFolder("upper", 10);
-        frmMain form = Start(upper, upper, "Upper Pane Column Headers Font Name", "DejaVu Serif", "Upper Pane Column Headers Font Size", "14", "Upper Pane Grid Line Color", "-65536");
+        frmMain form = Start(upper, upper, "Upper Pane Column Headers Font Name", "DejaVu Serif", "Upper Pane Column Headers Font Size", "14", "Upper Pane Grid Line Color", "-65536", "Upper Pane Font Size", "16");
         DataGridView grid = Get<DataGridView>(form, "dataGridView1");
         Assert.Equal("DejaVu Serif", grid.ColumnHeadersDefaultCellStyle.Font.Name);
+        Assert.Equal(14, grid.ColumnHeadersDefaultCellStyle.Font.Size);
+        // The pane font reaches the grid's rows, which are as high as it needs.
+        Names(grid);
+        Assert.Equal(16, grid.Rows[0].Cells[0].InheritedStyle.Font.Size);
+        Assert.True(grid.Rows[0].Height > grid.Font.Height);
+        // The header font dialog starts from the header font: OK keeps it.
+        Answer("OK");
+        Get<ToolStripMenuItem>(form, "toolStripMenuItem42").PerformClick();
         Assert.Equal(14, grid.ColumnHeadersDefaultCellStyle.Font.Size);
 
         Answer("OK");
@@ -684,7 +757,7 @@ public class TurboBrowserTests : IDisposable
     }
 
     [Fact]
-    public void BookmarksSaveTheFoldersEachWithItsOwnIndexAndAreListed()
+    public void BookmarksSaveTheFoldersEachWithItsOwnIndexAreListedAndEachOpensItsOwn()
     {
         if (InProgramFolder()) return;
         string upper = MakeFolder("upper", 10), lower = MakeFolder("lower", 10);
@@ -700,14 +773,25 @@ public class TurboBrowserTests : IDisposable
         string[] expected = { "0|" + upper + "|" + lower, "1|" + label + "|" + lower };
         Assert.Equal(expected, File.ReadAllLines("Bookmarks/bookmark.txt"));
         Assert.True(File.Exists("Bookmarks/TurboBrowser.1"));
-        string[] listed = null;
-        WhenShown<frmBookmarks>(dialog =>
+
+        // A double-click on a bookmark ends the program, which then starts again on its folders.
+        foreach (int index in new[] { 0, 1 })
         {
-            listed = All<ListBox>(dialog).Single().Items.Cast<string>().ToArray();
-            dialog.Close();
-        });
-        Get<ToolStripButton>(form, "toolStripButton13").PerformClick();
-        Assert.Equal(expected, listed);
+            string[] listed = null;
+            WhenShown<frmBookmarks>(dialog =>
+            {
+                ListBox list = All<ListBox>(dialog).Single();
+                listed = list.Items.Cast<string>().ToArray();
+                list.SelectedIndex = index;
+                Call(list, "OnDoubleClick", EventArgs.Empty);
+            });
+            Get<ToolStripButton>(form, "toolStripButton13").PerformClick();
+            Assert.Equal(expected, listed);
+            Assert.True(WaitFor(() => form.IsDisposed));
+            form = new frmMain();
+            form.Show();
+            Assert.EndsWith(index == 0 ? "upper" : "lower", Get<ToolStripStatusLabel>(form, "toolStripStatusLabel1").Text);
+        }
     }
 
     [Fact]

@@ -36,7 +36,9 @@ namespace TurboBrowser
 
         static uint SHEmptyRecycleBin(IntPtr hwnd, string root, RecycleFlags flags)
         {
-            if (Directory.Exists(sTrashFolder))
+            bool bConfirmed = (flags & RecycleFlags.SHERB_NOCONFIRMATION) != 0
+                || MessageBox.Show("Delete every item in the Recycle Bin for good?", "Empty Recycle Bin", MessageBoxButtons.YesNo, MessageBoxIcon.Warning) == DialogResult.Yes;
+            if (bConfirmed && Directory.Exists(sTrashFolder))
             {
                 Directory.Delete(sTrashFolder, true);
             }
