@@ -162,7 +162,7 @@ Partial Public Class Form1
             .Items.Add(New Mylist("Every 18 Hours", 64800000))                   'Index = 17
             .Items.Add(New Mylist("Once A Day", 86400000))                       'Index = 18
             'Initialize Correct Interval - Default = Every Hour
-            If hshAppSettings("Settings_WallPaperInterval") = Nothing Then
+            If hshAppSettings("Settings_WallPaperInterval") Is Nothing Then
                 .SelectedIndex = 12
             Else
                 .SelectedIndex = Convert.ToInt32(hshAppSettings("Settings_WallPaperInterval"))

@@ -50,7 +50,7 @@ Partial Public Class Form1 : Inherits System.Windows.Forms.Form
 
     Private Sub nfiExplorer_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles nfiExplorer.MouseDown
         If MenuItem29.Checked Then
-            LaunchEXE(Application.StartupPath & "\turbobrowser.exe")
+            LaunchEXE(Path.Combine(Application.StartupPath, "turbobrowser.exe"))
         Else
             LaunchEXE(sWindDir & "\" & "explorer.exe", "/e")
         End If
@@ -134,8 +134,8 @@ Partial Public Class Form1 : Inherits System.Windows.Forms.Form
         If r = Windows.Forms.DialogResult.OK Then
             Dim fi As IO.FileInfo
             Dim sSelectedPath As String = FolderBrowserDialog1.SelectedPath
-            ' The trailing backslash lets file names be appended directly to build full paths.
-            ' This form is also what is remembered as the last folder.
+            ' The folder is remembered as the last folder with a trailing backslash; each entry is
+            ' the file's full name, whose separator the platform's image loading reads.
             If Not sSelectedPath.EndsWith("\") Then sSelectedPath = sSelectedPath & "\"
             Dim di As New DirectoryInfo(FolderBrowserDialog1.SelectedPath)
             ProgressBar1.Maximum = di.GetFiles.Length
@@ -143,18 +143,21 @@ Partial Public Class Form1 : Inherits System.Windows.Forms.Form
             If di.GetFiles.Length > 0 Then
                 ProgressBar1.Value = 1
                 ProgressBar1.Visible = True
+                ' Entries added here open no preview (Mono's list raises SelectedIndexChanged when
+                ' one is added).
+                bClick = False
                 For Each fi In di.GetFiles
                     ' Only .JPG, .BMP and .GIF files are imported, compared without regard to
                     ' case.
                     If fi.Extension.ToUpper = ".JPG" Or fi.Extension.ToUpper = ".BMP" Or fi.Extension.ToUpper = ".GIF" Then
                         If chkAllowDuplicateWallpapers.Checked Then
-                            lstWallPapers.Items.Add(sSelectedPath & fi.Name)
+                            lstWallPapers.Items.Add(fi.FullName)
                             lFileCount += 1
                         Else
                             ' Duplicates are found by comparing the whole path strings already in
                             ' the list.
-                            If Not lstWallPapers.Items.Contains(sSelectedPath & fi.Name) Then
-                                lstWallPapers.Items.Add(sSelectedPath & fi.Name)
+                            If Not lstWallPapers.Items.Contains(fi.FullName) Then
+                                lstWallPapers.Items.Add(fi.FullName)
                                 lFileCount += 1
                             End If
                         End If
@@ -163,6 +166,7 @@ Partial Public Class Form1 : Inherits System.Windows.Forms.Form
                         ProgressBar1.PerformStep()
                     End If
                 Next
+                bClick = True
                 ProgressBar1.Visible = False
                 UpdateImageList()
                 hshAppSettings.item("Settings_SelectedPath") = sSelectedPath

@@ -94,6 +94,23 @@ Public Class AccountsAndMenusTests
 
         f.MenuItem29.PerformClick()
         Assert.Equal("Turbo Browser", f.nfiExplorer.Text)
+        ' TurboBrowser starts from the folder beside IconTray and keeps running; its trial stamp
+        ' is left as it was found.
+        Dim sTrialFile As String = "/501bt.reg"
+        Dim trial() As Byte = If(File.Exists(sTrialFile), File.ReadAllBytes(sTrialFile), Nothing)
+        [Call](f, "nfiExplorer_MouseDown", f.nfiExplorer, New MouseEventArgs(MouseButtons.Left, 1, 0, 0, 0))
+        Dim running As Func(Of Boolean) =
+            Function()
+                Using p As Process = Process.Start("pgrep", "-f " & Path.Combine(Application.StartupPath, "turbobrowser.exe"))
+                    p.WaitForExit()
+                    Return p.ExitCode = 0
+                End Using
+            End Function
+        Assert.True(WaitFor(running))
+        Threading.Thread.Sleep(3000)
+        Assert.True(running())
+        Process.Start("pkill", "-f " & Path.Combine(Application.StartupPath, "turbobrowser.exe")).WaitForExit()
+        If trial IsNot Nothing Then File.WriteAllBytes(sTrialFile, trial) Else File.Delete(sTrialFile)
         f.MenuItem2.PerformClick()
         Answer("OK")
         Assert.True(Start().MenuItem29.Checked)

@@ -131,6 +131,10 @@ Public Class WallpaperTests
 
         f.cboWallpaperInterval.SelectedIndex = 0
         Assert.Equal(60000, f.aTimerDateTime.Interval)
+        ' "Disable Auto Wallpaper" is kept across a restart.
+        f.MenuItem2.PerformClick()
+        Answer("OK")
+        Assert.Equal(0, Start().cboWallpaperInterval.SelectedIndex)
     End Sub
 
     <Fact>
@@ -170,19 +174,33 @@ Public Class WallpaperTests
         Assert.Equal(f.FontDialog1.Font.Size, f.lstWallPapers.Font.Size)
     End Sub
     <Fact>
-    Public Sub AddFolderImportsItsImagesWithoutDuplicates()
+    Public Sub AddFolderImportsItsImagesWithoutDuplicatesForPreviewSlideShowAndWallpaper()
         If RunInProgramFolder() Then Return
         Dim sFolder As String = Directory.CreateDirectory(Path.Combine(Application.StartupPath, "pictures")).FullName
         MakeImage("pictures/a.bmp", 20)
-        MakeImage("pictures/b.bmp", 20)
+        Dim sSecond As String = MakeImage("pictures/b.bmp", 30)
         File.WriteAllText(Path.Combine(sFolder, "notes.txt"), "not an image")
         Dim f As Form1 = StartWithCars()
         SetSetting("Settings_SelectedPath", sFolder)
         Answer("OK", "OK")
         f.btnSelectFolder.PerformClick()
+        Assert.Equal("ADD ALL IMAGES FROM FOLDER|2 files imported to wallapers list.", Seen(2))
+
+        ' An imported image previews, becomes the wallpaper and shows in the slide show.
+        Answer("Close")
+        f.lstWallPapers.SelectedIndex = 1
+        Assert.StartsWith("[30 x 10]", f.lblImageProperties.Text)
+        f.btnSetWallPaper.PerformClick()
+        Assert.Equal("SetWallPaper.exe " & sSecond & " 0", File.ReadAllText("stand-ins.log").Trim())
+        f.btnSlideShow.PerformClick()
+        Assert.Contains("[30 x 10]", Slide().lblFileName.Text)
+        Assert.EndsWith("[2 of 2]", Slide().lblFileName.Text)
+        [Call](Slide(), "frmDisplayImage_Click", Slide().pctImage, EventArgs.Empty)
+        [Call](f, "TimerSlideShow_Tick", f.TimerSlideShow, EventArgs.Empty)
+
+        ' Imported again, with an entry selected, the folder adds nothing.
         Answer("OK", "OK")
         f.btnSelectFolder.PerformClick()
-        Assert.Equal("ADD ALL IMAGES FROM FOLDER|2 files imported to wallapers list.", Seen(2))
         Assert.Equal(2, File.ReadAllLines(CategoryList("Cars")).Length)
     End Sub
 End Class
