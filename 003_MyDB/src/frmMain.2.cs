@@ -566,17 +566,17 @@ namespace MyDB
             sFieldValues = sline.Split(new char[] { ',' });
             string sPkField = sltPrimaryKeys[cmbTables.Text].ToString();
 
-            // Column names cover every list field except the primary key and are rebuilt for each
-            // line.
+            // Column names cover every list field except the primary key, by its field name (a
+            // linked field without its " -> ..." part), and are rebuilt for each line.
             for (int num = 0; num < lstFields.Items.Count; num++)
               if (lstFields.Items[num].ToString() != sPkField)
-                sInsertColumnNames = sInsertColumnNames + "[" + lstFields.Items[num].ToString() + "],";
+                sInsertColumnNames = sInsertColumnNames + "[" + FieldName(lstFields.Items[num].ToString()) + "],";
 
             OleDbCommand cmd = new OleDbCommand();
             // Values are taken by position: CSV column num feeds list field num. The file's
             // columns must follow the current field order. A comma inside a value splits it.
             for (int num = 0; num < lstFields.Items.Count - 1; num++)
-              switch (htFieldNameType[lstFields.Items[num]].ToString())
+              switch (htFieldNameType[FieldName(lstFields.Items[num].ToString())].ToString())
               {
                 case "7":
                 case "130":

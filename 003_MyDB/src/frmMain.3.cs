@@ -224,6 +224,10 @@ namespace MyDB
                 userTable = ds.Tables[sTableName];
                 // The grid's columns are made again for each page, from the page's own columns.
                 bLoadingPage = true;
+                // Mono's grid keeps its new-row state once its new row has been entered and left
+                // (the row it adds on entering moves the new row down), and bound anew in that state
+                // it would take the page's last row for its new row. The page ends that state.
+                typeof(DataGridView).GetField("new_row_editing", System.Reflection.BindingFlags.Instance | System.Reflection.BindingFlags.NonPublic)?.SetValue(userDataGridView, false);
                 userDataGridView.DataSource = null;
                 userDataGridView.Columns.Clear();
                 bindingSource1.DataSource = userTable;

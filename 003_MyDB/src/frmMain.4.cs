@@ -92,7 +92,10 @@ namespace MyDB
             // The grid adds a row as soon as its new row is entered; one nothing was typed into is
             // left out.
             DataRow[] changed = userTable.Rows.Cast<DataRow>().Where(r => r.RowState == DataRowState.Modified || (r.RowState == DataRowState.Added && sFields.Any(f => !(r[f] is DBNull)))).ToArray();
-            if (changed.Length == 0)
+            // Such a row, once left, is no row of the table: the page is loaded again without it,
+            // at the same cell.
+            bool bNewRowLeft = userTable.Rows.Cast<DataRow>().Any(r => r.RowState == DataRowState.Added && !changed.Contains(r) && r != SelectedRow());
+            if (changed.Length == 0 && !bNewRowLeft)
                 return;
             try
             {
@@ -115,8 +118,13 @@ namespace MyDB
                 }
                 foreach (DataRow row in changed)
                     row.AcceptChanges();
-                if (changed.Any(r => r[PrimaryKey] is DBNull))
+                if (changed.Any(r => r[PrimaryKey] is DBNull) || bNewRowLeft)
+                {
+                    System.Drawing.Point cell = userDataGridView.CurrentCellAddress;
                     LoadPage();
+                    if (cell.Y >= 0 && cell.Y < userTable.Rows.Count)
+                        userDataGridView.CurrentCell = userDataGridView[cell.X, cell.Y];
+                }
             }
             catch (Exception ex)
             {

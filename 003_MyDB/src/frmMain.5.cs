@@ -410,11 +410,17 @@ namespace MyDB
             prgProgress.Visible = false;
         }
 
-        // A double-click on a row opens its record, as a click on its header does.
+        // A double-click on a row opens its record and saves it, as a click on its header does.
+        // The edit the double-click began in its cell is ended first, or ending it later would
+        // write the cell's old text over the record view's value.
         private void userDataGridView_DoubleClick(object sender, EventArgs e)
         {
+            userDataGridView.EndEdit();
             if (userDataGridView.CurrentRow != null && SelectedRow() != null)
+            {
                 userDataGridView_RowHeaderMouseClick(userDataGridView, new DataGridViewCellMouseEventArgs(-1, userDataGridView.CurrentRow.Index, 0, 0, new MouseEventArgs(MouseButtons.Left, 2, 0, 0, 0)));
+                SaveChanges();
+            }
         }
     }
 }

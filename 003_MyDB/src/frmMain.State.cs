@@ -50,8 +50,9 @@ namespace MyDB
         public frmMain()
         {
             InitializeComponent();
-            // After the record view's OK the record's cells are written; then they are saved.
-            RecView.FormClosed += delegate { BeginInvoke(new MethodInvoker(SaveChanges)); };
+            // The record view's OK writes the record's cells in the handler joined before this one;
+            // then they are saved.
+            userDataGridView.RowHeaderMouseClick += delegate { SaveChanges(); };
         }
 
         protected override void Dispose(bool disposing)

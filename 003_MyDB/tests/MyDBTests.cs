@@ -206,7 +206,7 @@ public class MyDBTests
         MakeDatabase();
         string file = Path.Combine(Application.StartupPath, "movies.csv");
         File.WriteAllLines(file, new[] { "Title,Genre,Released,Seen,Price,Notes,Cover", "F,1,2006-06-06 00:00:00,1,6,six,f.png", "G,2,2007-07-07 00:00:00,0,7,,", "H" });
-        frmMain form = Start("Table", "Movies");
+        frmMain form = Start("Table", "Movies", "Fields Movies", string.Join("\t", "ID", "Title", "Genre -> Genres.ID=Name", "Released", "Seen", "Price", "Notes", "Cover"));
         Answer("=" + file, "Yes", "OK");
         Click(form, "importDataFromExcelToolStripMenuItem");
         Assert.StartsWith("ERROR|Index was outside the bounds of the array.", Seen.Last());
@@ -215,6 +215,8 @@ public class MyDBTests
         Answer("=" + file, "No", "OK");
         Click(form, "importDataFromExcelToolStripMenuItem");
         Assert.Equal("OK|1 record imported.", Seen.Last());
+        // The linked field is imported into its own column.
+        Assert.Equal("3", Query("SELECT Genre FROM Movies WHERE Title = 'I'"));
         Assert.Equal(new[] { "A", "B", "C", "D", "E", "F", "G", "I" }, Titles(form));
     }
 
@@ -242,6 +244,14 @@ public class MyDBTests
         if (InProgramFolder()) return;
         MakeDatabase();
         frmMain form = Start("Table", "Movies", "Records Per Page", "10");
+        // The grid's new row entered and left adds no row, and the grid goes on showing the
+        // table's rows, no more and no fewer, after each change and a refresh.
+        DataGridView grid = Grid(form);
+        grid.CurrentCell = grid.Rows[grid.NewRowIndex].Cells["Title"];
+        grid.CurrentCell = grid.Rows[1].Cells["Title"];
+        Assert.Equal(new[] { "A", "B", "C", "D", "E" }, Titles(form));
+        Click(form, "toolStripButton_Refresh");
+        Assert.Equal(new[] { "A", "B", "C", "D", "E" }, Titles(form));
         Click(form, "toolStripButton_AddMovie");
         Assert.Equal("6|", Query("SELECT ID, Title FROM Movies ORDER BY ID DESC LIMIT 1"));
         Assert.Equal(6, Grid(form).CurrentRow.Index + 1);
@@ -259,7 +269,7 @@ public class MyDBTests
         Answer("Yes");
         Click(form, "toolStripButton_Delete");
         Assert.Equal("", Query("SELECT ID FROM Movies WHERE Title = 'C'"));
-        Assert.DoesNotContain("C", Titles(form));
+        Assert.Equal(Query("SELECT group_concat(ifnull(Title, ''), ',') FROM Movies"), string.Join(",", Titles(form)));
     }
 
     [Fact]
@@ -283,6 +293,8 @@ public class MyDBTests
         Application.DoEvents();
         Assert.Equal("5", Query("SELECT COUNT(*) FROM Movies"));
         grid.CurrentCell = grid.Rows[grid.NewRowIndex].Cells["Title"];
+        // As between a click and the first key, the program takes in the row the grid added.
+        Application.DoEvents();
         grid.BeginEdit(true);
         grid.EditingControl.Text = "Foxtrot";
         grid.CurrentCell = grid.Rows[0].Cells["Title"];
@@ -307,11 +319,10 @@ public class MyDBTests
             All<NumericUpDown>(dialog).First().Value = 30;
             dialog.AcceptButton.PerformClick();
         });
-        Call(form, "userDataGridView_RowHeaderMouseClick", Grid(form), new DataGridViewCellMouseEventArgs(-1, 0, 0, 0, new MouseEventArgs(MouseButtons.Left, 1, 0, 0, 0)));
-        Application.DoEvents();
+        Call(Grid(form), "OnRowHeaderMouseClick", new DataGridViewCellMouseEventArgs(-1, 0, 0, 0, new MouseEventArgs(MouseButtons.Left, 1, 0, 0, 0)));
+        Assert.Equal("Alpha|3|0", Query("SELECT Title, Genre, Seen FROM Movies WHERE ID = 1"));
         // A title of 50 characters is as wide as the 420-pixel view allows: 420 - 80 - 60.
         Assert.Equal("A|280|Drama|2001-01-01|True|True|1.5", shown);
-        Assert.Equal("Alpha|3|0", Query("SELECT Title, Genre, Seen FROM Movies WHERE ID = 1"));
         var layout = new Hashtable();
         frmCDLIBMain.CFGFile_IO("Movies_recview.mdf", layout, "read");
         Assert.Equal("30", layout["Field Height"]);
@@ -321,11 +332,28 @@ public class MyDBTests
             All<NumericUpDown>(dialog).First().Value = 24;
             dialog.CancelButton.PerformClick();
         });
-        Call(form, "userDataGridView_RowHeaderMouseClick", Grid(form), new DataGridViewCellMouseEventArgs(-1, 1, 0, 0, new MouseEventArgs(MouseButtons.Left, 1, 0, 0, 0)));
+        Call(Grid(form), "OnRowHeaderMouseClick", new DataGridViewCellMouseEventArgs(-1, 1, 0, 0, new MouseEventArgs(MouseButtons.Left, 1, 0, 0, 0)));
         layout.Clear();
         frmCDLIBMain.CFGFile_IO("Movies_recview.mdf", layout, "read");
         Assert.Equal("24", layout["Field Height"]);
         Assert.Equal("B", Query("SELECT Title FROM Movies WHERE ID = 2"));
+
+        // A double-click on a cell, which begins its edit, opens the record: that field's new
+        // value is saved too.
+        DataGridView grid = Grid(form);
+        System.Drawing.Rectangle cell = grid.GetCellDisplayRectangle(grid.Columns["Title"].Index, 2, false);
+        var click = new MouseEventArgs(MouseButtons.Left, 1, cell.X + 5, cell.Y + 5, 0);
+        Call(grid, "OnMouseDown", click);
+        Call(grid, "OnMouseUp", click);
+        Application.DoEvents();
+        grid.BeginEdit(false);
+        WhenShown<frmRecView>(dialog =>
+        {
+            All<Control>(dialog).Single(c => c.Name == "Title").Text = "Charlie";
+            dialog.AcceptButton.PerformClick();
+        });
+        Call(grid, "OnDoubleClick", EventArgs.Empty);
+        Assert.Equal("Charlie", Query("SELECT Title FROM Movies WHERE ID = 3"));
     }
 
     [Fact]
@@ -552,7 +580,7 @@ public class MyDBTests
             shown = All<DateTimePicker>(dialog).Single().Value.Date;
             dialog.CancelButton.PerformClick();
         });
-        Call(form, "userDataGridView_RowHeaderMouseClick", Grid(form), new DataGridViewCellMouseEventArgs(-1, 5, 0, 0, new MouseEventArgs(MouseButtons.Left, 1, 0, 0, 0)));
+        Call(Grid(form), "OnRowHeaderMouseClick", new DataGridViewCellMouseEventArgs(-1, 5, 0, 0, new MouseEventArgs(MouseButtons.Left, 1, 0, 0, 0)));
         Assert.Equal(new DateTime(1999, 12, 31), shown);
         Click(form, "exitToolStripMenuItem");
         Assert.Equal(new DateTime(1999, 12, 31).ToLongDateString(), Saved()["Default Date"]);
@@ -634,7 +662,10 @@ public class MyDBTests
         Click(form, "aboutDesktopPhotoDBToolStripMenuItem");
         Assert.StartsWith("http://www.vendor.example/movielibrary.html|", Seen[0]);
         Assert.Equal("WARNING|Invalid registration code!", Seen[2]);
-        Assert.Equal("About Movie Library|Movie Library\nVersion " + Application.ProductVersion + "\nTrial Version [30 days left]", Seen[3]);
+        // The program's version alone, as its assembly has it.
+        string version = typeof(frmMain).Assembly.GetName().Version.ToString(3);
+        Assert.EndsWith("\"Movie Library " + version + "\"", Seen[1]);
+        Assert.Equal("About Movie Library|Movie Library\nVersion " + version + "\nTrial Version [30 days left]", Seen[3]);
 
         Click(form, "toolStripMenuContents");
         Assert.True(WaitFor(() => File.Exists("stand-ins.log")));
