@@ -86,7 +86,7 @@ public class TurboBrowserTests : IDisposable
         // The menus show the captions of their jobs, none made of code names or numbers.
         string[] captions = new[] { "menuStrip1", "contextMenuStripGrid1", "contextMenuStripGrid2", "contextMenuStripTree1", "contextMenuStripTree2" }
             .SelectMany(menu => Captions(Get<ToolStrip>(form, menu).Items)).ToArray();
-        Assert.Empty(captions.Where(c => c.StartsWith("Item ") || c.Contains("Strip")));
+        Assert.DoesNotContain(captions, c => c.StartsWith("Item ") || c.Contains("Strip"));
     }
 
     static IEnumerable<string> Captions(ToolStripItemCollection items) =>
