@@ -92,9 +92,10 @@ namespace MyDB
             // The grid adds a row as soon as its new row is entered; one nothing was typed into is
             // left out.
             DataRow[] changed = userTable.Rows.Cast<DataRow>().Where(r => r.RowState == DataRowState.Modified || (r.RowState == DataRowState.Added && sFields.Any(f => !(r[f] is DBNull)))).ToArray();
-            // Such a row, once left, is no row of the table: the page is loaded again without it,
-            // at the same cell.
-            bool bNewRowLeft = userTable.Rows.Cast<DataRow>().Any(r => r.RowState == DataRowState.Added && !changed.Contains(r) && r != SelectedRow());
+            // Such a row, once the added rows are left, is no row of the table: the page is loaded
+            // again without it, at the same cell. (Mono's grid, its new row entered while the
+            // page's last row is current, adds two rows and the second is the current one.)
+            bool bNewRowLeft = userTable.Rows.Cast<DataRow>().Any(r => r.RowState == DataRowState.Added && !changed.Contains(r)) && SelectedRow()?.RowState != DataRowState.Added;
             if (changed.Length == 0 && !bNewRowLeft)
                 return;
             try

@@ -292,14 +292,23 @@ public class MyDBTests
         grid.CurrentCell = grid.Rows[0].Cells["Title"];
         Application.DoEvents();
         Assert.Equal("5", Query("SELECT COUNT(*) FROM Movies"));
-        grid.CurrentCell = grid.Rows[grid.NewRowIndex].Cells["Title"];
-        // As between a click and the first key, the program takes in the row the grid added.
-        Application.DoEvents();
-        grid.BeginEdit(true);
-        grid.EditingControl.Text = "Foxtrot";
-        grid.CurrentCell = grid.Rows[0].Cells["Title"];
-        Application.DoEvents();
-        Assert.Equal("6|Foxtrot", Query("SELECT ID, Title FROM Movies WHERE ID = 6"));
+        void AddThroughNewRow(string title)
+        {
+            grid.CurrentCell = grid.Rows[grid.NewRowIndex].Cells["Title"];
+            // As between a click and the first key, the program takes in the row the grid added.
+            Application.DoEvents();
+            grid.BeginEdit(true);
+            grid.EditingControl.Text = title;
+            grid.CurrentCell = grid.Rows[0].Cells["Title"];
+            Application.DoEvents();
+        }
+        AddThroughNewRow("Foxtrot");
+        // Rows typed in are added one after another, also with the new row entered from the page's
+        // last row.
+        grid.CurrentCell = grid.Rows[grid.NewRowIndex - 1].Cells["Title"];
+        AddThroughNewRow("Golf");
+        Assert.Equal("6|Foxtrot,7|Golf", Query("SELECT group_concat(ID || '|' || Title, ',') FROM Movies WHERE ID > 5"));
+        Assert.Equal(Query("SELECT group_concat(Title, ',') FROM Movies"), string.Join(",", Titles(form)));
     }
 
     [Fact]

@@ -364,8 +364,9 @@ namespace TurboBrowser
 
             // /k keeps the window open after the command, and /d lets cd switch drive as well as
             // folder. The quotes keep a path with spaces as one argument: "C:\My Files" gives /k
-            // cd /d "C:\My Files".
-            string sArguments = @"/k cd /d " + '"' + sPath + '"';
+            // cd /d "C:\My Files". A trailing backslash is doubled, so it does not escape the
+            // closing quote: "C:\" gives /k cd /d "C:\\".
+            string sArguments = @"/k cd /d " + '"' + sPath + (sPath.EndsWith(@"\") ? @"\" : "") + '"';
 
             pProcess.StartInfo.Arguments = sArguments;
             pProcess.StartInfo.FileName = "CMD.exe";

@@ -710,6 +710,16 @@ public class TurboBrowserTests : IDisposable
     }
 
     [Fact]
+    public void CommandWindowOpensOnThePanesRootFolder()
+    {
+        if (InProgramFolder()) return;
+        frmMain form = Start("/.\\", "/.\\");
+        Get<ToolStripButton>(form, "toolStripButton9").PerformClick();
+        Assert.True(WaitFor(() => StandIns != ""));
+        Assert.Equal("CMD.exe /k cd /d /.\\", StandIns.Trim());
+    }
+
+    [Fact]
     public void PreferencesApplyAtOnceAndAtTheNextStartFromTheirOwnSettings()
     {
         if (InProgramFolder()) return;
