@@ -117,6 +117,11 @@ Partial Public Class Form1
     Protected Overrides Sub Dispose(ByVal disposing As Boolean)
         If disposing AndAlso components IsNot Nothing Then
             components.Dispose()
+            ' Mono's NotifyIcon(IContainer) does not add the icon to the container, so the tray icons
+            ' are disposed here; else the finalizer thread takes each out of the tray and hangs there.
+            For Each nfi As NotifyIcon In {nfiMonth, nfiDateOfMonth, nfiDayOfWeek, nfiExplorer, nfiDOS, nfiAccounts}
+                nfi.Dispose()
+            Next
         End If
         MyBase.Dispose(disposing)
     End Sub

@@ -88,6 +88,18 @@ Public Class IconTrayTests
     End Sub
 
     <Fact>
+    Public Sub ExitDisposesTheSixTrayIcons()
+        If RunInProgramFolder() Then Return
+        Dim f As Form1 = Start()
+        Dim nDisposed As Integer = 0
+        For Each nfi As NotifyIcon In {f.nfiMonth, f.nfiDateOfMonth, f.nfiDayOfWeek, f.nfiExplorer, f.nfiDOS, f.nfiAccounts}
+            AddHandler nfi.Disposed, Sub() nDisposed += 1
+        Next
+        f.MenuItem3.PerformClick()
+        Assert.Equal(6, nDisposed)
+    End Sub
+
+    <Fact>
     Public Sub MonthIconTellsWhenWindowsLastStartedForWorkstationAndServer()
         If RunInProgramFolder() Then Return
         Dim f As Form1 = Start()
