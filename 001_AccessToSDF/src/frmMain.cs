@@ -51,7 +51,8 @@ namespace AccessToSDF
 			if(dlgOpen.ShowDialog() == DialogResult.OK)
 			{
 				txtAccessFile.Text = dlgOpen.FileName;
-				txtCommandLine.Text = txtSDFFile.Text + " /le=a2007 /ae";
+				// The command shown names the chosen file, as the check box's handler builds it.
+				chkAccess2007_CheckedChanged(sender, e);
 			}
 
 		}

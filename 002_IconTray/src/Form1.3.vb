@@ -221,13 +221,13 @@ Partial Public Class Form1
         Dim sOldTop As String = hshAppSettings("Settings_WindowsTop"),
             sOldLeft As String = hshAppSettings("Settings_WindowsLeft")
 
-        If sOldTop = "" Or sOldTop.StartsWith("-") Then
+        If sOldTop = "" OrElse sOldTop.StartsWith("-") Then
             Top = 0
         Else
             Top = Convert.ToInt16(sOldTop)
         End If
 
-        If sOldLeft = "" Or sOldLeft.StartsWith("-") Then
+        If sOldLeft = "" OrElse sOldLeft.StartsWith("-") Then
             Left = 0
         Else
             Left = Convert.ToInt16(sOldLeft)
@@ -306,6 +306,7 @@ Partial Public Class Form1
         Dim upTime As New System.Diagnostics.PerformanceCounter("System", "System Up Time")
         upTime.NextValue()
         GetSystemUpTime = TimeSpan.FromSeconds(upTime.NextValue())
+        upTime.Dispose()
     End Function
 
 #End Region 'GET LAST START TIME OF THE MACHINE

@@ -265,8 +265,9 @@ Partial Public Class Form1 : Inherits System.Windows.Forms.Form
     End Sub
 
     Private Sub ComputeUpTime()
-        nTicks = Environment.TickCount
-        ' TickCount is milliseconds since system start, held in a 32-bit Int32. Dividing by 1000
+        nTicks = Environment.TickCount And &HFFFFFFFFL
+        ' TickCount is milliseconds since system start, held in a 32-bit Int32 that turns negative
+        ' after 24.9 days; read as unsigned, it counts up to 49.7 days. Dividing by 1000
         ' gives whole seconds, which the steps below split by 86400, 3600 and 60. For example,
         ' 90061000 ms gives 90061 s, which is 1 day, 1 hour, 1 minute and 1 second.
         nTicks /= 1000
@@ -293,7 +294,12 @@ Partial Public Class Form1 : Inherits System.Windows.Forms.Form
 
     Private Sub lstCategories_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles lstCategories.SelectedIndexChanged
         hshAppSettings.item("Settings_CategoryIndex") = lstCategories.SelectedIndex
+        ' Cleared with bClick False, as the other list changes made in code are, so the wallpaper
+        ' list's handler does not run with no selection.
+        Dim bWasClick As Boolean = bClick
+        bClick = False
         lstWallPapers.Items.Clear()
+        bClick = bWasClick
         LoadWallPapers()
     End Sub
 
@@ -424,6 +430,7 @@ Partial Public Class Form1 : Inherits System.Windows.Forms.Form
 
     Private Sub btnDeleteFile_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnDeleteFile.Click
         Dim r As Integer
+        If Not lstWallPapers.SelectedItems.Count > 0 Then Exit Sub
         r = MessageBox.Show("Are you sure you want to delete """ & lstWallPapers.SelectedItems(0).ToString & """ from your hard drive?", "WARNING!", MessageBoxButtons.YesNo, MessageBoxIcon.Exclamation)
         If r = DialogResult.Yes Then
             Dim sSelection As String = lstWallPapers.SelectedItems(0).ToString

@@ -91,6 +91,7 @@ Partial Public Class Form1
         strWriter.Close()
         strWriter.Dispose()
         strWriter = Nothing
+        Return True
     End Function
   
     Private Sub EnterRegistrationID()

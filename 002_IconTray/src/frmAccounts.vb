@@ -77,9 +77,9 @@ Public Class frmAccounts
 
         If hshAppSettings("Category_Index") IsNot Nothing Then
             ' A stale index falls back to the first category; for example, a saved 5 with 3
-            ' categories gives 0. A saved -1 passes through and shows all rows.
+            ' categories gives 0, and with no category -1. A saved -1 passes through and shows all rows.
             If hshAppSettings("Category_Index") >= lstCategories.Items.Count Then
-                lstCategories.SelectedIndex = 0
+                lstCategories.SelectedIndex = Math.Min(0, lstCategories.Items.Count - 1)
             Else
                 lstCategories.SelectedIndex = hshAppSettings("Category_Index")
             End If
@@ -151,8 +151,8 @@ Public Class frmAccounts
                         If lstCategories.Items.Contains(chrCharArray(6)) = False Then
                             lstCategories.Items.Add(chrCharArray(6))
                         End If
+                        nRowIndex = nRowIndex + 1
                     End If
-                    nRowIndex = nRowIndex + 1
                 End While
 
             Catch ex As System.SystemException
@@ -228,6 +228,8 @@ Public Class frmAccounts
     ''' </summary>
     Private Sub DataGridView1_CellDoubleClick(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellEventArgs) Handles dgvAccounts.CellDoubleClick
         Dim bError As Boolean = False
+        ' A header cell (row -1) holds no account.
+        If nCurrentRow < 0 Then Exit Sub
         If nCurrentColumn = 3 Then
             Dim frmGETPASSWORD As New frmGetPasword
             frmGETPASSWORD.Text = "SET ACCOUNT PASSWORD"
@@ -238,8 +240,9 @@ Public Class frmAccounts
             End If
         ElseIf nCurrentColumn = 1 Then
 
-            Dim sDoubleClickValue As String = dgvAccounts.Rows(nCurrentRow).Cells(1).Value.ToString
-            Dim sPasswordValue As String = dgvAccounts.Rows(nCurrentRow).Cells("Password").Value.ToString
+            ' A cell never filled in, as on the new-entry row, holds Nothing and reads as "".
+            Dim sDoubleClickValue As String = Convert.ToString(dgvAccounts.Rows(nCurrentRow).Cells(1).Value)
+            Dim sPasswordValue As String = Convert.ToString(dgvAccounts.Rows(nCurrentRow).Cells("Password").Value)
             If sPasswordValue <> Nothing And sPasswordValue <> "" Then
                 Try
                     Clipboard.SetText(CDSSLIB.DECRYPT(sPasswordValue))
@@ -261,7 +264,7 @@ Public Class frmAccounts
             If bError2 = False Then
                 Try
                     Process.Start(sDoubleClickValue)
-                    Me.Text = dgvAccounts.Rows(nCurrentRow).Cells(0).Value.ToString
+                    Me.Text = Convert.ToString(dgvAccounts.Rows(nCurrentRow).Cells(0).Value)
                 Catch ex As Exception
                     MessageBox.Show(sDoubleClickValue, ex.Message, MessageBoxButtons.OK, MessageBoxIcon.Error)
                     bError = True

@@ -46,6 +46,13 @@ Public Class AccountsAndMenusTests
         [Call](fa, "DataGridView1_CellDoubleClick", fa.dgvAccounts, New DataGridViewCellEventArgs(1, 1))
         Assert.Equal("pw2", Clipboard.GetText())
         Assert.StartsWith("Cannot find the specified file|http://mail.example", Seen.Last())
+        ' A header and the new-entry row's empty URL hold no address to open.
+        [Call](fa, "DataGridView1_CellClick", fa.dgvAccounts, New DataGridViewCellEventArgs(3, -1))
+        [Call](fa, "DataGridView1_CellDoubleClick", fa.dgvAccounts, New DataGridViewCellEventArgs(3, -1))
+        [Call](fa, "DataGridView1_CellClick", fa.dgvAccounts, New DataGridViewCellEventArgs(1, 2))
+        Answer("OK")
+        [Call](fa, "DataGridView1_CellDoubleClick", fa.dgvAccounts, New DataGridViewCellEventArgs(1, 2))
+        Assert.EndsWith("|", Seen.Last())
 
         fa.btnOK.PerformClick()
         Assert.Equal(Account("bank", "pw9", "Money"), File.ReadAllLines(AccountsFile)(1))
@@ -55,6 +62,14 @@ Public Class AccountsAndMenusTests
         fa.dgvAccounts.Rows(0).Cells(0).Value = "changed"
         fa.btnCancel.PerformClick()
         Assert.Equal(Account("bank", "pw9", "Money"), File.ReadAllLines(AccountsFile)(1))
+
+        ' A saved category with no accounts left shows the empty list, and the layout is read.
+        hshAppSettings("Category_Index") = 0
+        File.WriteAllLines(AccountsFile, {ZALDEMEX_Libary.ENCRYPT("none")})
+        File.WriteAllLines(Path.Combine(Application.StartupPath, "Grid.dat"), {"0", "0", "600", "300", "123", "100", "80", "70", "70", "70", "70"})
+        fa = OpenAccounts(f)
+        Assert.Equal(-1, fa.lstCategories.SelectedIndex)
+        Assert.Equal(123, fa.dgvAccounts.Columns(0).Width)
     End Sub
 
     <Fact>

@@ -107,6 +107,8 @@ Public Class WallpaperTests
         f.btnDeleteFile.PerformClick()
         Assert.False(File.Exists(sSmall))
         Assert.Empty(f.lstWallPapers.Items)
+        ' With no wallpaper selected, Delete File does nothing.
+        f.btnDeleteFile.PerformClick()
 
         Answer("=" & sWide)
         f.btnSelectImages.PerformClick()

@@ -22,6 +22,9 @@ namespace MyDB
     /// </summary>
     private void userDataGridView_RowHeaderMouseClick(object sender, DataGridViewCellMouseEventArgs e)
     {
+      // The new-row line holds no record to show.
+      if (userDataGridView.Rows[e.RowIndex].IsNewRow)
+        return;
       if (File.Exists(sTableName + "_recview.mdf"))
         LoadRecView(sTableName + "_recview.mdf");
       else
@@ -357,7 +360,7 @@ namespace MyDB
                 else
                 {
                   // "$12.50" is stored as 12.50. For "($12.50)" the substring drops "($" and the
-                  // trailing ")", so the stored value is also 12.50, positive.
+                  // trailing ")", and the amount in parentheses is stored negative, -12.50.
                   if (((TextBox)textboxes[textnum]).Text.StartsWith("$"))
                     userDataGridView.Rows[e.RowIndex].Cells[cnt].Value = Convert.ToDecimal(((TextBox)textboxes[textnum]).Text.Substring(1));
                   else
@@ -367,7 +370,7 @@ namespace MyDB
                       int n1 = sTemp.IndexOf("$");
                       int n2 = sTemp.IndexOf(")");
                       sTemp = sTemp.Substring(n1 + 1, sTemp.Length - n1 - 2);
-                      userDataGridView.Rows[e.RowIndex].Cells[cnt].Value = Convert.ToDecimal(sTemp);
+                      userDataGridView.Rows[e.RowIndex].Cells[cnt].Value = -Convert.ToDecimal(sTemp);
 
                     }
                     else
@@ -396,21 +399,21 @@ namespace MyDB
       SaveRecView(sTableName);
 
       // Labels exist for every column, while the other controls only up to their counters.
-      // Removing them leaves the dialog empty for the next record.
+      // Disposing them takes them out of the dialog, which is left empty for the next record.
       for (cnt = 0; cnt < userTable.Columns.Count; cnt++)
-        RecView.Controls.Remove(((Label)labels[cnt]));
+        ((Label)labels[cnt]).Dispose();
 
       for (cnt = 0; cnt < textnum; cnt++)
-        RecView.Controls.Remove(((TextBox)textboxes[cnt]));
+        ((TextBox)textboxes[cnt]).Dispose();
 
       for (cnt = 0; cnt < comboboxnum; cnt++)
-        RecView.Controls.Remove(((ComboBox)comboboxes[cnt]));
+        ((ComboBox)comboboxes[cnt]).Dispose();
 
       for (cnt = 0; cnt < checkboxnum; cnt++)
-        RecView.Controls.Remove(((CheckBox)checkboxes[cnt]));
+        ((CheckBox)checkboxes[cnt]).Dispose();
 
       for (cnt = 0; cnt < dtpnum; cnt++)
-        RecView.Controls.Remove(((DateTimePicker)dtpickers[cnt]));
+        ((DateTimePicker)dtpickers[cnt]).Dispose();
     }
 
     private void btnUp_Click(object sender, EventArgs e)
@@ -573,9 +576,12 @@ namespace MyDB
                 sInsertColumnNames = sInsertColumnNames + "[" + FieldName(lstFields.Items[num].ToString()) + "],";
 
             OleDbCommand cmd = new OleDbCommand();
-            // Values are taken by position: CSV column num feeds list field num. The file's
-            // columns must follow the current field order. A comma inside a value splits it.
-            for (int num = 0; num < lstFields.Items.Count - 1; num++)
+            // Values are taken by position: CSV column nColumn feeds the same list field as the
+            // column names, the key skipped. The file's columns must follow the current field
+            // order. A comma inside a value splits it.
+            int nColumn = 0;
+            for (int num = 0; num < lstFields.Items.Count; num++)
+              if (lstFields.Items[num].ToString() != sPkField)
               switch (htFieldNameType[FieldName(lstFields.Items[num].ToString())].ToString())
               {
                 case "7":
@@ -583,12 +589,13 @@ namespace MyDB
                   sInsertValue = sInsertValue + "?,";
                   // OleDb binds "?" placeholders by position; the parameter names are not used for
                   // binding.
-                  cmd.Parameters.AddWithValue("@p" + num, sFieldValues[num]);
+                  cmd.Parameters.AddWithValue("@p" + num, sFieldValues[nColumn++]);
                   break;
                 default:
                   sInsertValue = sInsertValue + "?,";
                   // Apart from types 7 and 130, an empty CSV value is inserted as DBNull.
-                  cmd.Parameters.AddWithValue("@p" + num, sFieldValues[num] == "" ? (object)DBNull.Value : sFieldValues[num]);
+                  cmd.Parameters.AddWithValue("@p" + num, sFieldValues[nColumn] == "" ? (object)DBNull.Value : sFieldValues[nColumn]);
+                  nColumn++;
                   break;
               }
 
@@ -651,6 +658,14 @@ namespace MyDB
           return;
         }
 
+      // Is Exactly on a linked field filters on the key of the value picked in cboCriteria.
+      if (cboCriteria.Visible && (cboCondOp.SelectedIndex == 1) && (cboCriteria.SelectedIndex == -1))
+      {
+        MessageBox.Show("Please select a criteria.", "WARNING", MessageBoxButtons.OK, MessageBoxIcon.Exclamation);
+        cboCriteria.Focus();
+        return;
+      }
+
       // AND/OR is required only when the filter already holds an expression.
       if ((cboAND_OR.SelectedIndex == -1) && ((txtFilter.Text != "") && (txtFilter.Text != null)))
       {
@@ -658,8 +673,9 @@ namespace MyDB
         return;
       }
 
-      // Doubles single quotes so the typed text stays inside the quoted literal. The escaped text
-      // stays in txtCriteria.
+      // Doubles single quotes so the typed text stays inside the quoted literal. The typed text is
+      // put back at the end, so a second criterion does not escape it again.
+      string sTypedCriteria = txtCriteria.Text;
       txtCriteria.Text = txtCriteria.Text.Replace("'", "''");
       string filterValue = null;
       int dash = lstFields.Text.IndexOf("->");
@@ -766,7 +782,7 @@ namespace MyDB
           txtFilter.Text = txtFilter.Text + "[" + lstFields.Text + "] " + filterValue;
         else
           txtFilter.Text = txtFilter.Text + " " + cboAND_OR.Text + " [" + lstFields.Text + "] " + filterValue;
-
+      txtCriteria.Text = sTypedCriteria;
     }
 
     private void btnClearCriteria_Click(object sender, EventArgs e)

@@ -211,13 +211,15 @@ public class MyDBTests
         Click(form, "importDataFromExcelToolStripMenuItem");
         Assert.StartsWith("ERROR|Index was outside the bounds of the array.", Seen.Last());
 
-        File.WriteAllLines(file, new[] { "I,3,2008-08-08 00:00:00,1,8,eight,i.png" });
+        File.WriteAllLines(file, new[] { "I,3,2008-08-08 00:00:00,1,8,eight,i.png", "J,,2009-09-09 00:00:00,0,9,nine," });
         Answer("=" + file, "No", "OK");
         Click(form, "importDataFromExcelToolStripMenuItem");
-        Assert.Equal("OK|1 record imported.", Seen.Last());
-        // The linked field is imported into its own column.
+        Assert.Equal("OK|2 records imported.", Seen.Last());
+        // The linked field is imported into its own column; an empty number is no value, an empty
+        // text an empty one.
         Assert.Equal("3", Query("SELECT Genre FROM Movies WHERE Title = 'I'"));
-        Assert.Equal(new[] { "A", "B", "C", "D", "E", "F", "G", "I" }, Titles(form));
+        Assert.Equal("NULL|''", Query("SELECT quote(Genre) || '|' || quote(Cover) FROM Movies WHERE Title = 'J'"));
+        Assert.Equal(new[] { "A", "B", "C", "D", "E", "F", "G", "I", "J" }, Titles(form));
     }
 
     // The database's answer to a query, one line a row, through the sqlite3 tool.
@@ -323,13 +325,16 @@ public class MyDBTests
             Control Field(string name) => All<Control>(dialog).Single(c => c.Name == name);
             shown = string.Join("|", Field("Title").Text, Field("Title").Width, Field("Genre").Text, All<DateTimePicker>(dialog).Single().Value.ToString("yyyy-MM-dd"), ((CheckBox)Field("Seen")).Checked, ((TextBox)Field("Notes")).Multiline, Field("Price").Text);
             Field("Title").Text = "Alpha";
+            Field("Price").Text = "($12.50)";
             ((ComboBox)Field("Genre")).SelectedItem = "Action";
             ((CheckBox)Field("Seen")).Checked = false;
             All<NumericUpDown>(dialog).First().Value = 30;
             dialog.AcceptButton.PerformClick();
         });
         Call(Grid(form), "OnRowHeaderMouseClick", new DataGridViewCellMouseEventArgs(-1, 0, 0, 0, new MouseEventArgs(MouseButtons.Left, 1, 0, 0, 0)));
-        Assert.Equal("Alpha|3|0", Query("SELECT Title, Genre, Seen FROM Movies WHERE ID = 1"));
+        Assert.Equal("Alpha|3|0|-12.5", Query("SELECT Title, Genre, Seen, Price FROM Movies WHERE ID = 1"));
+        // The new-row line opens no record view.
+        Call(Grid(form), "OnRowHeaderMouseClick", new DataGridViewCellMouseEventArgs(-1, Grid(form).NewRowIndex, 0, 0, new MouseEventArgs(MouseButtons.Left, 1, 0, 0, 0)));
         // A title of 50 characters is as wide as the 420-pixel view allows: 420 - 80 - 60.
         Assert.Equal("A|280|Drama|2001-01-01|True|True|1.5", shown);
         var layout = new Hashtable();
@@ -501,9 +506,17 @@ public class MyDBTests
         Assert.Equal("[Title]  = 'B' OR [Title]  = 'D'", filter.Text);
         Get<Button>(form, "btnFindMovie").PerformClick();
         Assert.Equal(new[] { "B", "D" }, Titles(form));
+        // The text stays as typed; its quote is doubled in the filter alone.
+        criteria.Text = "O'Neil";
+        AddCriteria();
+        Assert.Equal("O'Neil", criteria.Text);
+        Assert.EndsWith(" OR [Title]  = 'O''Neil'", filter.Text);
 
         Choose("Genre -> Genres.ID=Name");
         ComboBox linked = Get<ComboBox>(form, "cboCriteria");
+        Answer("OK");
+        AddCriteria();
+        Assert.Equal("WARNING|Please select a criteria.", Seen.Last());
         linked.SelectedItem = "Comedy";
         andOr.SelectedItem = "AND";
         AddCriteria();

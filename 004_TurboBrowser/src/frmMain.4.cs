@@ -92,6 +92,7 @@ namespace TurboBrowser
                 if (toolStripStatusLabel1.Text == null || toolStripStatusLabel1.Text == "")
                 {
                     this.Cursor = Cursors.Default;
+                    bRecursiveCall = false;
                     return;
                 }
                 sUpperPaneFolder = toolStripStatusLabel1.Text;
@@ -257,7 +258,9 @@ namespace TurboBrowser
                                 // rows blank.
                                 if (shinfo.hIcon != IntPtr.Zero)
                                 {
-                                    Icon icon = Icon.FromHandle(shinfo.hIcon);
+                                    // The icon is copied, and the shell's handle destroyed.
+                                    Icon icon = (Icon)Icon.FromHandle(shinfo.hIcon).Clone();
+                                    DestroyIcon(shinfo.hIcon);
                                     // The raw byte count is shown when bShowFileSizeInBytes is
                                     // set. Otherwise sGetFileSize formats the length.
                                     if (bShowFileSizeInBytes)
@@ -275,7 +278,7 @@ namespace TurboBrowser
                                     if (!cboFileSpec1.Items.Contains("*" + fi.Extension.ToLower()) &&
                                         fi.Extension != "") cboFileSpec1.Items.Add("*" + fi.Extension.ToLower());
                                     
-                                    if (toolStripProgressBar2.Value < toolStripProgressBar2.Maximum) toolStripProgressBar2.Value = fileEntries1.Length;
+                                    if (toolStripProgressBar2.Value < toolStripProgressBar2.Maximum) toolStripProgressBar2.Value = NumFiles;
                                     Application.DoEvents(); // do this last to update the progress bar
 
                                     if (bCancel)
@@ -322,10 +325,7 @@ namespace TurboBrowser
         {
             if (sUpperPaneFolder.StartsWith("Desktop"))
             {
-                string username = WindowsIdentity.GetCurrent().Name;
-                int n = username.IndexOf("\\");
-                if (n > 0) username = username.Substring(n + 1);
-                sUpperPaneFolder = @"C:\Documents and Settings\" + username + @"\" + sUpperPaneFolder;
+                sUpperPaneFolder = Environment.GetFolderPath(Environment.SpecialFolder.UserProfile) + @"\" + sUpperPaneFolder;
             }
             toolStripStatusLabel1.Text = sUpperPaneFolder;
         }
@@ -334,10 +334,7 @@ namespace TurboBrowser
         {
             if (sLowerPaneFolder.StartsWith("Desktop"))
             {
-                string username = WindowsIdentity.GetCurrent().Name;
-                int n = username.IndexOf("\\");
-                if (n > 0) username = username.Substring(n + 1);
-                sLowerPaneFolder = @"C:\Documents and Settings\" + username + @"\" + sLowerPaneFolder;
+                sLowerPaneFolder = Environment.GetFolderPath(Environment.SpecialFolder.UserProfile) + @"\" + sLowerPaneFolder;
             }
             toolStripStatusLabel2.Text = sLowerPaneFolder;
         }
@@ -405,6 +402,7 @@ namespace TurboBrowser
                 if (toolStripStatusLabel2.Text == null || toolStripStatusLabel2.Text == "")
                 {
                     this.Cursor = Cursors.Default;
+                    bRecursiveCall = false;
                     return;
                 }
                 sLowerPaneFolder = toolStripStatusLabel2.Text;
@@ -555,7 +553,8 @@ namespace TurboBrowser
                                 // entries than nFiles.
                                 if (shinfo.hIcon != IntPtr.Zero)
                                 {
-                                    Icon icon = Icon.FromHandle(shinfo.hIcon);
+                                    Icon icon = (Icon)Icon.FromHandle(shinfo.hIcon).Clone();
+                                    DestroyIcon(shinfo.hIcon);
                                     if (bShowFileSizeInBytes)
                                         Files2.Add(new Files(icon, fi.Name, fi.Length.ToString(), sGetLastWriteTime(file), extType));
                                     else if(File.Exists(file))
@@ -571,7 +570,7 @@ namespace TurboBrowser
                                     if (!cboFileSpec2.Items.Contains("*" + fi.Extension.ToLower()) &&
                                         fi.Extension != "") cboFileSpec2.Items.Add("*" + fi.Extension.ToLower());
                                     
-                                    if (toolStripProgressBar2.Value < toolStripProgressBar2.Maximum) toolStripProgressBar2.Value = fileEntries2.Length;
+                                    if (toolStripProgressBar2.Value < toolStripProgressBar2.Maximum) toolStripProgressBar2.Value = NumFiles;
                                     Application.DoEvents(); // do this last to update the progress bar
 
                                     if (bCancel)

@@ -67,9 +67,9 @@ namespace TurboBrowser
             }
 
             bOnce1 = true;
-            // The status label still holds the folder shown before this click, because it is only
-            // updated below. A length of 3 means a drive root such as "C:\".
-            if (toolStripStatusLabel1.Text.Length == 3) getFolderSizeToolStripMenuItem.Text = "Get Drive Info";
+            // The folder this click shows is a drive root such as "C:\" when its node is a root of
+            // three characters.
+            if (e.Node.Parent == null && e.Node.Text.Length == 3) getFolderSizeToolStripMenuItem.Text = "Get Drive Info";
             else getFolderSizeToolStripMenuItem.Text = "Get Folder Size";
 
             if (e.Node.Parent != null) toolStripStatusLabel1.Text = e.Node.Parent.FullPath + "\\" + e.Node.Text;
@@ -152,7 +152,7 @@ namespace TurboBrowser
 
             bOnce2 = true;
 
-            if (toolStripStatusLabel2.Text.Length == 3) getFolderSizeToolStripMenuItem1.Text = "Get Drive Info";
+            if (e.Node.Parent == null && e.Node.Text.Length == 3) getFolderSizeToolStripMenuItem1.Text = "Get Drive Info";
             else getFolderSizeToolStripMenuItem1.Text = "Get Folder Size";
 
             if (e.Node.Parent != null) toolStripStatusLabel2.Text = e.Node.Parent.FullPath + "\\" + e.Node.Text;
@@ -463,11 +463,6 @@ namespace TurboBrowser
                             {
                                 File.SetAttributes(sSource, FileAttributes.Normal);
                                 bYesToAll = true;
-                                // This answer deletes the file with File.Delete and continues
-                                // straight away, so the recycle-bin choice below is not used for
-                                // this file. Later read-only files still reach it.
-                                File.Delete(sSource);
-                                continue;
                             }
                             else if (frmYesNoYesToAllAbort.sAnswer == "No")
                             {
@@ -567,8 +562,6 @@ namespace TurboBrowser
                             {
                                 File.SetAttributes(sSource, FileAttributes.Normal);
                                 bYesToAll = true;
-                                File.Delete(sSource);
-                                continue;
                             }
                             else if (frmYesNoYesToAllAbort.sAnswer == "No")
                             {
@@ -808,6 +801,8 @@ namespace TurboBrowser
             }
             catch (Exception e)
             {
+                // A file not copied keeps its source when the copy is part of a move.
+                bNoDelete = true;
                 MessageBox.Show(e.Message,
                                     "COPY ERROR",
                                     MessageBoxButtons.OK,
@@ -825,9 +820,9 @@ namespace TurboBrowser
 
             string sArgs = "/k DEL " + "\"" + sFilename + "\"";
             proc.StartInfo.FileName = "CMD.exe";
+            proc.StartInfo.Arguments = sArgs;
             proc.Start();
 
-            proc.StartInfo.Arguments = sArgs;
             proc.Close();
         }
         //----------------------------
@@ -1020,7 +1015,7 @@ namespace TurboBrowser
                 FileInfo fi = new FileInfo(sSource);
                 this.Cursor = Cursors.WaitCursor;
                 
-                toolStripStatusLabel.Text = string.Format("BUSY: Copying {0} ({1} bytes)...", sFileName, fi.Length.ToString("#,###"));
+                toolStripStatusLabel.Text = string.Format("BUSY: Copying {0} ({1} bytes)...", sFileName, (fi.Exists ? fi.Length : 0).ToString("#,###"));
                 Application.DoEvents();
 
                 try
@@ -1083,6 +1078,7 @@ namespace TurboBrowser
                 catch (Exception e)
                 {
                     MessageBox.Show(e.Message.ToString(), "ERROR (CopyToLowerFolder)", MessageBoxButtons.OK, MessageBoxIcon.Error);
+                    bNoDelete = true;
                     break;
                 }
                 toolStripProgressBar2.Value = i;

@@ -86,19 +86,10 @@ namespace TurboBrowser
             //Create work directory
             string saWd = saFn.Substring(0, saFn.LastIndexOf(@"\"));
             //Assign shortcut details
-            //Get user name
-            var u = WindowsIdentity.GetCurrent().Name;
-            // Strips the domain part of the account name, for example "OFFICE\jsmith" gives
-            // "jsmith". The test is > 0, so a name without a backslash is kept whole.
-            var u2 = u.IndexOf(@"\");
-            if (u2 > 0)
-            {
-                u = u.Substring(u2 + 1);
-            }
             WshShell = new WshShellClass();
             // The .lnk name is the chosen shortcut name plus ".lnk", placed under the current
             // user's Desktop folder.
-            IWshRuntimeLibrary.IWshShortcut Shortcut = (IWshRuntimeLibrary.IWshShortcut)WshShell.CreateShortcut(@"C:\Documents and Settings\" + u + @"\Desktop\" + saFn3 + ".lnk");
+            IWshRuntimeLibrary.IWshShortcut Shortcut = (IWshRuntimeLibrary.IWshShortcut)WshShell.CreateShortcut(Environment.GetFolderPath(Environment.SpecialFolder.DesktopDirectory) + @"\" + saFn3 + ".lnk");
             Shortcut.TargetPath = saFn;
             Shortcut.Description = saFn3;
             Shortcut.WorkingDirectory = saWd;
@@ -949,10 +940,16 @@ namespace TurboBrowser
         {
             if (e.KeyCode == Keys.Enter)
             {
-                // The box must hold a whole number, or Convert.ToInt32 throws. The tooltip groups
-                // digits, for example 5000 shows as "5,000", while 0 formats as an empty string
-                // under "#,###".
-                lNumFilesToShow = Convert.ToInt32(toolStripTextBox1.Text);
+                // Only a whole number is taken; other text gives way to the threshold in use. The
+                // tooltip groups digits, for example 5000 shows as "5,000", while 0 formats as an
+                // empty string under "#,###".
+                int nThreshold;
+                if (!int.TryParse(toolStripTextBox1.Text, out nThreshold))
+                {
+                    toolStripTextBox1.Text = lNumFilesToShow.ToString();
+                    return;
+                }
+                lNumFilesToShow = nThreshold;
                 toolStripTextBox1.ToolTipText = string.Format("Turbo mode threshold = {0} files",
                     lNumFilesToShow.ToString("#,###"));
                 //Save the change

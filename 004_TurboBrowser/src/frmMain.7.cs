@@ -219,7 +219,7 @@ namespace TurboBrowser
             saveFileDialog1.Title = "Zip file name?";
             saveFileDialog1.Filter = "Zip (*.zip)|*.zip";
             saveFileDialog1.FileName = sZipFileName;
-            saveFileDialog1.InitialDirectory = toolStripStatusLabel1.Text;
+            saveFileDialog1.InitialDirectory = sFolder;
             saveFileDialog1.RestoreDirectory = true;
 
             if (saveFileDialog1.ShowDialog() != DialogResult.OK)
@@ -714,8 +714,8 @@ namespace TurboBrowser
         }
 
         /// <summary>
-        /// nSortOrder is a single field shared by both panes. The saved order keys are per pane,
-        /// but this also changes the order the lower pane uses at its next reload.
+        /// nSortOrder is a single field shared by both panes; each pane's load sets it again from
+        /// its own order item before it sorts.
         /// </summary>
         private void ascendingToolStripMenuItem1_Click(object sender, EventArgs e)
         {
@@ -809,8 +809,8 @@ namespace TurboBrowser
         }
 
         /// <summary>
-        /// nSortOrder is a single field shared by both panes. The saved order keys are per pane,
-        /// but this also changes the order the upper pane uses at its next reload.
+        /// nSortOrder is a single field shared by both panes; each pane's load sets it again from
+        /// its own order item before it sorts.
         /// </summary>
         private void ascendingToolStripMenuItem2_Click(object sender, EventArgs e)
         {

@@ -22,7 +22,7 @@ namespace TurboBrowser
         /// This is read on every Compare call and shared by all SizeComparer instances, so changing
         /// it during a sort leaves the order inconsistent.
         /// </summary>
-        private static int nSortOrder = 0;  //Asc, 1=descending
+        private static int nSortOrder = 0;  //1=ascending, 2=descending
         public static bool bUseBuiltInImgView = false;  //user selects external program or builtin ImgViewer
 
         //Compares the length of two files.
@@ -40,7 +40,7 @@ namespace TurboBrowser
                 long pLength1 = (pFileInfo1 == null) ? -1 : pFileInfo1.Length;
                 long pLength2 = (pFileInfo2 == null) ? -1 : pFileInfo2.Length;
 
-                //Check the nSortOrder for descending
+                //Check the nSortOrder for ascending
                 if (nSortOrder == 1)
                 {
                     if (pLength1 > pLength2)
@@ -103,7 +103,7 @@ namespace TurboBrowser
         private enum RecycleFlags : int
         {
             SHERB_NOCONFIRMATION = 0x00000001,
-            SHERB_NOPROGRESSUI = 0x00000001,
+            SHERB_NOPROGRESSUI = 0x00000002,
             SHERB_NOSOUND = 0x00000004
         }
     }

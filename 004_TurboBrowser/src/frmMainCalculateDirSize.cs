@@ -707,6 +707,7 @@ namespace TurboBrowser
 
             // The full recursive size is measured here only to show size and counts in the status
             // bar before copying.
+            nNumFiles = nNumFolders = 0;
             String directorySize = sGetFileSize(lCalculateDirectorySize(directoryInfo1, true));
 
             //------------------------------
@@ -794,8 +795,8 @@ namespace TurboBrowser
         /// <summary>
         /// Copies the files of SourcePath into DestinationPath, creating it if needed, and with
         /// bRecursive repeats this for every subfolder. With overwriteexisting false,
-        /// FileInfo.CopyTo throws when a target file exists. Returns true whenever this level
-        /// finishes without an exception, including when SourcePath does not exist.
+        /// FileInfo.CopyTo throws when a target file exists. Returns true when this level and its
+        /// subfolders finish without an exception, including when SourcePath does not exist.
         /// </summary>
         private bool CopyDirectory(String SourcePath, String DestinationPath, bool overwriteexisting, bool bRecursive)
         {
@@ -837,17 +838,19 @@ namespace TurboBrowser
                             //copy all the sub folder and its contents, they are wholly placed as is including all files in all subfolder
 
                             if (CopyDirectory(subfolder, DestinationPath + subFolderInfo.Name, overwriteexisting, true) == false)
-                                returnvalue = false;
+                                return false;
                         }
                     }
 
                 }
                 returnvalue = true;
             }
-            catch (Exception)
+            catch (Exception ex)
             {
-                // Any failure stops copying at this level, and files already copied stay in place.
+                // Any failure stops copying at this level and is shown; files already copied stay
+                // in place.
                 returnvalue = false;
+                MessageBox.Show(ex.Message, "ERROR (CopyDirectory)", MessageBoxButtons.OK, MessageBoxIcon.Error);
 
             }
 
@@ -883,6 +886,7 @@ namespace TurboBrowser
 
             DirectoryInfo directoryInfo1 = new DirectoryInfo(toolStripStatusLabel2.Text);
 
+            nNumFiles = nNumFolders = 0;
             String directorySize = sGetFileSize(lCalculateDirectorySize(directoryInfo1, true));
 
             //------------------------------

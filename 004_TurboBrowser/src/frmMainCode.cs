@@ -63,7 +63,7 @@ namespace TurboBrowser {
 				FileInfo lFile = new FileInfo(sFullFileName);
 				// "#,###" formats 1234567 as "1,234,567". A zero-byte file formats as an empty
 				// string.
-				toolStripStatusLabel.Text = string.Format("BUSY: Copying {0} ({1} bytes)...", sSourceFile, lFile.Length.ToString("#,###"));
+				toolStripStatusLabel.Text = string.Format("BUSY: Copying {0} ({1} bytes)...", sSourceFile, (lFile.Exists ? lFile.Length : 0).ToString("#,###"));
 				System.Windows.Forms.Application.DoEvents();
 				
 				try {
@@ -107,6 +107,7 @@ namespace TurboBrowser {
 				}
 				catch (System.Exception oException) {
 					System.Windows.Forms.MessageBox.Show(oException.Message.ToString(), "ERROR (CopyToUpperFolder)", System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Error);
+					bNoDelete = true;
 					break;
 				}
 			}
@@ -182,9 +183,10 @@ namespace TurboBrowser {
 		private void toolStripTextBox1_Click(object sender, System.EventArgs e) {
 			string sX = InputBox("Maximum # of files before going into turbo mode?", lNumFilesToShow.ToString());
 			if (sX == null || sX == "") {return;}
-			// Non-numeric input throws here, so the setting is saved only after a successful
-			// parse.
-			lNumFilesToShow = System.Convert.ToInt32(sX);
+			// Only a whole number is taken and saved.
+			int nThreshold;
+			if (!int.TryParse(sX, out nThreshold)) {return;}
+			lNumFilesToShow = nThreshold;
 			hshCFGItems["Turbo Mode Threshold"] = sX;
 		}
 		private static string InputBox(string sTitle, string sInput) {
@@ -202,9 +204,9 @@ namespace TurboBrowser {
 		#region PROPERTID DIALOG
 		private void propertiesToolStripMenuItem_Click(object sender, System.EventArgs e) {
 			string sFileName = null;
-			// In full-path mode the name comes from cell [0,0], the first row.
+			// In full-path mode the selected row's name is its full path.
 			if (dataGridView1[2, 0].Value == null) {
-				sFileName = dataGridView1[0, 0].Value.ToString();
+				sFileName = dataGridView1.SelectedRows[0].Cells["File Name"].Value.ToString();
 			}
 			else {
 				// A folder ending in a backslash, such as a drive root, gets no second separator.
@@ -235,7 +237,7 @@ namespace TurboBrowser {
 		private void propertiesToolStripMenuItem2_Click(object sender, System.EventArgs e) {
 			string sFileName = null;
 			if (dataGridView2[2, 0].Value == null) {
-				sFileName = dataGridView2[0, 0].Value.ToString();
+				sFileName = dataGridView2.SelectedRows[0].Cells["File Name"].Value.ToString();
 			}
 			else {
 				if (toolStripStatusLabel2.Text.EndsWith("\\")) {
@@ -514,7 +516,7 @@ namespace TurboBrowser {
             nActivePane = 2;
             nQuadrantNum = 4;
             if ((e.Button == System.Windows.Forms.MouseButtons.Left) && (e.Clicks == 1)) {
-				treeView2.DoDragDrop(toolStripStatusLabel2.Text, System.Windows.Forms.DragDropEffects.Copy);
+				if (bEnableFolderDragDrop) {treeView2.DoDragDrop(toolStripStatusLabel2.Text, System.Windows.Forms.DragDropEffects.Copy);}
 				this._OrigMousePoint = e.Location;
 				treeView2.MouseMove += new System.Windows.Forms.MouseEventHandler(this.treeView2_MouseMove);
 				treeView2.MouseUp += new System.Windows.Forms.MouseEventHandler(this.treeView2_MouseUp);

@@ -172,6 +172,20 @@ public class TurboBrowserTests : IDisposable
         Call(form, "toolStripTextBox1_KeyDown", threshold, new KeyEventArgs(Keys.Enter));
         Get<ToolStripMenuItem>(form, "toolStripMenuItem78").PerformClick();
         Assert.Contains(Path.Combine(upper, "a.txt"), Names(grid));
+        // Text that is no number leaves the threshold as it was.
+        threshold.Text = "many";
+        Call(form, "toolStripTextBox1_KeyDown", threshold, new KeyEventArgs(Keys.Enter));
+        Assert.Equal("2", threshold.Text);
+        // Properties show the selected row's file.
+        SelectOnly(grid, Path.Combine(upper, "b.dat"));
+        string shown = null;
+        WhenShown<frmFileAttributes>(dialog =>
+        {
+            shown = dialog.lblFileInfo.Text;
+            dialog.CancelButton.PerformClick();
+        });
+        Get<ToolStripMenuItem>(form, "propertiesToolStripMenuItem").PerformClick();
+        Assert.Contains("Size: 20 bytes", shown);
 
         // Split pane off and on again: each tree holds each root once.
         int roots = Get<TreeView>(form, "treeView1").Nodes.Count;
@@ -317,6 +331,11 @@ public class TurboBrowserTests : IDisposable
         Assert.Equal(new[] { "a.txt" }, Directory.GetFiles(trash).Select(Path.GetFileName));
         Assert.Equal(new[] { "b.dat", "c.txt" }, Directory.GetFiles(upper).Select(Path.GetFileName).OrderBy(n => n));
         Assert.StartsWith("Turbo Browser|\"b.dat\" is read-only.", Seen.Single());
+        // Yes to all sends a read-only file to the trash too.
+        SelectOnly(grid, "b.dat");
+        Answer("Yes to All");
+        Get<ToolStripMenuItem>(form, "deleteToolStripMenuItem").PerformClick();
+        Assert.Equal(new[] { "a.txt", "b.dat" }, Directory.GetFiles(trash).Select(Path.GetFileName).OrderBy(n => n));
 
         // Emptying asks first, as the delete confirmation option is on.
         Answer("No");
@@ -419,7 +438,8 @@ public class TurboBrowserTests : IDisposable
     public void FilesDraggedOrMovedBetweenPanesAndADeclinedOverwriteKeepsOnlyThatMovesSources()
     {
         if (InProgramFolder()) return;
-        string upper = MakeFolder("upper", 10, 20, 30), lower = MakeFolder("lower", 5);
+        string upper = MakeFolder("upper", 10, 20, 30, 40), lower = MakeFolder("lower", 5);
+        Directory.CreateDirectory(Path.Combine(lower, "d.dat/d.dat"));
         frmMain form = Start(upper, lower);
         DataGridView grid1 = Get<DataGridView>(form, "dataGridView1"), grid2 = Get<DataGridView>(form, "dataGridView2");
 
@@ -443,6 +463,13 @@ public class TurboBrowserTests : IDisposable
         Call(form, "dataGridView2_MouseDown", grid2, new MouseEventArgs(MouseButtons.Right, 1, 0, 0, 0));
         Call(form, "dataGridView1_DragDrop", grid1, new DragEventArgs(new DataObject("c.txt"), 0, 0, 0, DragDropEffects.Copy, DragDropEffects.Copy));
         Assert.True(File.Exists(Path.Combine(upper, "c.txt")) && File.Exists(Path.Combine(lower, "c.txt")));
+
+        // A move whose copy fails (folders of that name in the way) keeps the file.
+        SelectOnly(grid1, "d.dat");
+        Answer("OK");
+        Get<ToolStripMenuItem>(form, "toolStripMenuItem31").PerformClick();
+        Assert.StartsWith("COPY ERROR|", Seen.Last());
+        Assert.True(File.Exists(Path.Combine(upper, "d.dat")));
     }
 
     [Fact]
@@ -512,6 +539,16 @@ public class TurboBrowserTests : IDisposable
         Call(form, "treeView2_DragDrop", tree2, new DragEventArgs(new DataObject(upper), 0, 0, 0, DragDropEffects.Copy, DragDropEffects.Copy));
         Assert.True(File.Exists(Path.Combine(lower, "renamed/inner/a.txt")));
 
+        // A move whose sub-folder fails to copy (a file kept from overwriting) shows it and keeps the folder.
+        MakeFolder("renamed/outer/inner", 30);
+        MakeFolder("lower/outer/inner", 5);
+        Get<ToolStripMenuItem>(form, "toolStripMenuItem33").PerformClick();
+        SelectInUpperTree(form, Path.Combine(upper, "outer"));
+        Answer("No", "OK");
+        Get<ToolStripMenuItem>(form, "toolStripMenuItem48").PerformClick();
+        Assert.StartsWith("ERROR (CopyDirectory)|", Seen.Last());
+        Assert.True(File.Exists(Path.Combine(upper, "outer/inner/a.txt")));
+
         // A cancelled move keeps the folder; a finished one removes it.
         SelectInUpperTree(form, Path.Combine(upper, "inner"));
         Answer("Cancel");
@@ -525,6 +562,7 @@ public class TurboBrowserTests : IDisposable
         Answer("=made");
         Get<ToolStripMenuItem>(form, "toolStripMenuItem19").PerformClick();
         Assert.True(Directory.Exists(Path.Combine(lower, "made")));
+
     }
 
     // Lets two seconds of events (a folder watcher's, a timer's) reach the form.
@@ -580,7 +618,7 @@ public class TurboBrowserTests : IDisposable
         SelectOnly(Get<DataGridView>(form, "dataGridView1"), "a.txt");
         Answer("=Notes");
         Get<ToolStripMenuItem>(form, "toolStripMenuItem14").PerformClick();
-        string desktop = "C:/Documents and Settings/" + Environment.UserName + "/Desktop/Notes.lnk";
+        string desktop = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.DesktopDirectory), "Notes.lnk");
         Assert.Equal("TargetPath=" + upper + "\\a.txt", File.ReadAllLines(desktop)[0]);
 
         Answer("=" + Path.Combine(upper, "a.txt"), "=Link");

@@ -1,9 +1,10 @@
 // Stand-ins for the Windows DLL functions TurboBrowser calls: shell32's SHGetFileInfo (a file's
-// icon), SHFileOperation (delete to the recycle bin: the freedesktop trash folder
+// icon, a handle that user32's DestroyIcon releases), SHFileOperation (delete to the recycle bin: the freedesktop trash folder
 // ~/.local/share/Trash/files) and SHEmptyRecycleBin (empties it), user32's FlashWindowEx (the
 // task bar is the host's: nothing to flash) and a cursor made from a bitmap, and winmm's
 // mciSendStringA (the optical drive is a device: the command is recorded in stand-ins.log).
 using System;
+using System.Collections.Generic;
 using System.Drawing;
 using System.IO;
 using System.Windows.Forms;
@@ -17,10 +18,24 @@ namespace TurboBrowser
 
         static readonly string sTrashFolder = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData), "..", ".local", "share", "Trash", "files");
 
+        // The icons handed out by handle, until DestroyIcon releases them.
+        static readonly Dictionary<IntPtr, Icon> hshIcons = new Dictionary<IntPtr, Icon>();
+
         static IntPtr SHGetFileInfo(string pszPath, uint attr, ref SHFILEINFO psfi, uint cb, uint flags)
         {
-            psfi.hIcon = Icon.ExtractAssociatedIcon(pszPath).Handle;
+            Icon icon = Icon.ExtractAssociatedIcon(pszPath);
+            psfi.hIcon = icon.Handle;
+            hshIcons[icon.Handle] = icon;
             return (IntPtr)1;
+        }
+
+        static bool DestroyIcon(IntPtr hIcon)
+        {
+            if (!hshIcons.TryGetValue(hIcon, out Icon icon))
+                return false;
+            hshIcons.Remove(hIcon);
+            icon.Dispose();
+            return true;
         }
 
         static int SHFileOperation(ref SHFILEOPSTRUCT op)
