@@ -59,7 +59,7 @@ namespace AccessToSDF
 
 		private void chkAccess2007_CheckedChanged(object sender, System.EventArgs e)
 		{
-            txtCommandLine.Text = sPath + "DataPortCmd.exe /v /le=a2007 /ld=" + '"' + txtAccessFile.Text + '"' + " /sF=" + txtSDFFile.Text + " /ae";		}
+            txtCommandLine.Text = sPath + "\\DataPortCmd.exe /v /le=a2007 /ld=" + '"' + txtAccessFile.Text + '"' + " /sF=" + txtSDFFile.Text + " /ae";		}
 
 		private void btnSelectSDFFile_Click(object sender, System.EventArgs e)
 		{

@@ -415,7 +415,17 @@ namespace MyDB
         // write the cell's old text over the record view's value.
         private void userDataGridView_DoubleClick(object sender, EventArgs e)
         {
+            // The new row, which Mono's grid adds once it is entered, holds no record to open: the
+            // value the ended edit wrote in it (Mono's grid writes a date's empty text as
+            // DateTime.MinValue) is taken back, so the row stays one nothing was typed into.
+            DataRow row = SelectedRow();
+            object[] empty = row != null && row.RowState == DataRowState.Added && row.ItemArray.All(v => v is DBNull) ? row.ItemArray : null;
             userDataGridView.EndEdit();
+            if (empty != null)
+            {
+                row.ItemArray = empty;
+                return;
+            }
             if (userDataGridView.CurrentRow != null && SelectedRow() != null)
             {
                 userDataGridView_RowHeaderMouseClick(userDataGridView, new DataGridViewCellMouseEventArgs(-1, userDataGridView.CurrentRow.Index, 0, 0, new MouseEventArgs(MouseButtons.Left, 2, 0, 0, 0)));

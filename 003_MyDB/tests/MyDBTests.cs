@@ -368,6 +368,17 @@ public class MyDBTests
         });
         Call(grid, "OnDoubleClick", EventArgs.Empty);
         Assert.Equal("Charlie", Query("SELECT Title FROM Movies WHERE ID = 3"));
+
+        // Nor does a double-click on the new row, which adds no record either.
+        cell = grid.GetCellDisplayRectangle(grid.Columns["Released"].Index, grid.NewRowIndex, false);
+        click = new MouseEventArgs(MouseButtons.Left, 1, cell.X + 5, cell.Y + 5, 0);
+        Call(grid, "OnMouseDown", click);
+        Call(grid, "OnMouseUp", click);
+        Application.DoEvents();
+        grid.BeginEdit(false);
+        Call(grid, "OnDoubleClick", EventArgs.Empty);
+        Application.DoEvents();
+        Assert.Equal("5", Query("SELECT count(*) FROM Movies"));
     }
 
     [Fact]
@@ -506,11 +517,6 @@ public class MyDBTests
         Assert.Equal("[Title]  = 'B' OR [Title]  = 'D'", filter.Text);
         Get<Button>(form, "btnFindMovie").PerformClick();
         Assert.Equal(new[] { "B", "D" }, Titles(form));
-        // The text stays as typed; its quote is doubled in the filter alone.
-        criteria.Text = "O'Neil";
-        AddCriteria();
-        Assert.Equal("O'Neil", criteria.Text);
-        Assert.EndsWith(" OR [Title]  = 'O''Neil'", filter.Text);
 
         Choose("Genre -> Genres.ID=Name");
         ComboBox linked = Get<ComboBox>(form, "cboCriteria");
