@@ -1,8 +1,9 @@
 // Stand-ins for the Windows DLL functions TurboBrowser calls: shell32's SHGetFileInfo (a file's
-// icon, a handle that user32's DestroyIcon releases), SHFileOperation (delete to the recycle bin: the freedesktop trash folder
-// ~/.local/share/Trash/files) and SHEmptyRecycleBin (empties it), user32's FlashWindowEx (the
-// task bar is the host's: nothing to flash) and a cursor made from a bitmap, and winmm's
-// mciSendStringA (the optical drive is a device: the command is recorded in stand-ins.log).
+// icon, a handle that user32's DestroyIcon releases), SHFileOperation (delete to the recycle bin:
+// the freedesktop trash folder ~/.local/share/Trash/files) and SHEmptyRecycleBin (empties it),
+// user32's FlashWindowEx (the task bar is the host's: nothing to flash) and a cursor made from a
+// bitmap, and winmm's mciSendStringA (the optical drive is a device: the command is recorded in
+// stand-ins.log).
 using System;
 using System.Collections.Generic;
 using System.Drawing;
