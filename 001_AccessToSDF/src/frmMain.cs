@@ -81,7 +81,6 @@ namespace AccessToSDF
 		private void frmMain_Load(object sender, System.EventArgs e)
 		{
             string sFullPath = Application.ExecutablePath;
-            string sWorkDir = Path.GetFileNameWithoutExtension(sFullPath);
             sPath = Path.GetDirectoryName(sFullPath);
 
             if (File.Exists(sCFGFileName))
