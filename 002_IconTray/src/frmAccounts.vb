@@ -9,8 +9,8 @@ Public Class frmAccounts
     Inherits System.Windows.Forms.Form
     Public CDSSLIB As New ZALDEMEX_ClassLibrary.ZALDEMEX_Libary
     Private sMasterPassword As String
-    Private sFileName As String = Application.StartupPath & "\Accounts.dat"
-    Private sFileName2 As String = Application.StartupPath & "\Grid.dat"
+    Private sAccountFile As String = Application.StartupPath & "\Accounts.dat"
+    Private sGridFile As String = Application.StartupPath & "\Grid.dat"
     Private sLine As String = Nothing
     ''' <summary>
     ''' Set by CellClick and read by CellDoubleClick, so a double-click acts on the cell from the
@@ -21,7 +21,7 @@ Public Class frmAccounts
 
     Public Declare Function GetOpenClipboardWindow Lib "user32" () As Integer
 
-    Private Sub Form1_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub frmAccounts_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Me.TopMost = True
 
 
@@ -88,11 +88,11 @@ Public Class frmAccounts
 
         ' Grid.dat holds Left, Top, Width and Height, then one width per column: 4 + 7 = 11 lines.
         ' Each string is converted implicitly to Integer.
-        If File.Exists(sFileName2) Then
+        If File.Exists(sGridFile) Then
             Dim objStreamReader As StreamReader
             objStreamReader = Nothing
             Try
-                objStreamReader = File.OpenText(sFileName2)
+                objStreamReader = File.OpenText(sGridFile)
                 Me.Left = objStreamReader.ReadLine
                 Me.Top = objStreamReader.ReadLine
                 Me.Width = objStreamReader.ReadLine
@@ -120,15 +120,15 @@ Public Class frmAccounts
     ''' keeps it free of duplicates.
     ''' </summary>
     Private Sub LoadAccounts()
-        If System.IO.File.Exists(sFileName) Then
-            Dim chrCharArray(0) As String
+        If System.IO.File.Exists(sAccountFile) Then
+            Dim sFields(0) As String
             Dim objStreamReader As StreamReader
-            Dim sTrim As String = "|"
+            Dim sDelimiter As String = "|"
             Dim nRowIndex = 0
             dgvAccounts.Rows.Clear()
             objStreamReader = Nothing
             Try
-                objStreamReader = File.OpenText(sFileName)
+                objStreamReader = File.OpenText(sAccountFile)
                 ' Overwrites any value set through MASTERPASSWORD.
                 sMasterPassword = CDSSLIB.DECRYPT(objStreamReader.ReadLine)
                 While objStreamReader.Peek <> -1
@@ -136,20 +136,20 @@ Public Class frmAccounts
                     If sLine <> Nothing Then
                         ' A line needs at least seven fields, or index 6 throws. The Password
                         ' field stays encrypted here and is decrypted only when copied.
-                        chrCharArray = sLine.Split(sTrim)
-                        dgvAccounts.Rows.Add(chrCharArray)
+                        sFields = sLine.Split(sDelimiter)
+                        dgvAccounts.Rows.Add(sFields)
 
                         If lstCategories.SelectedIndex = -1 Then
                             dgvAccounts.Rows.Item(nRowIndex).Visible = True
-                        ElseIf chrCharArray(6) = lstCategories.Items(lstCategories.SelectedIndex) Then
+                        ElseIf sFields(6) = lstCategories.Items(lstCategories.SelectedIndex) Then
                             dgvAccounts.Rows.Item(nRowIndex).Visible = True
                         Else
 
                             dgvAccounts.Rows.Item(nRowIndex).Visible = False
                         End If
 
-                        If lstCategories.Items.Contains(chrCharArray(6)) = False Then
-                            lstCategories.Items.Add(chrCharArray(6))
+                        If lstCategories.Items.Contains(sFields(6)) = False Then
+                            lstCategories.Items.Add(sFields(6))
                         End If
                         nRowIndex = nRowIndex + 1
                     End If
@@ -190,7 +190,7 @@ Public Class frmAccounts
     ''' hence the check below. When another process holds the clipboard, the helper executable is
     ''' launched and its failure is ignored.
     ''' </summary>
-    Private Sub DataGridView1_CellClick(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellEventArgs) Handles dgvAccounts.CellClick
+    Private Sub dgvAccounts_CellClick(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellEventArgs) Handles dgvAccounts.CellClick
         Dim bError As Boolean = False
         nCurrentColumn = e.ColumnIndex
         nCurrentRow = e.RowIndex
@@ -226,7 +226,7 @@ Public Class frmAccounts
     ''' Column 3 prompts for a new password and stores it encrypted; an empty result leaves the cell
     ''' unchanged. Column 1 copies the decrypted password and then opens the URL through the shell.
     ''' </summary>
-    Private Sub DataGridView1_CellDoubleClick(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellEventArgs) Handles dgvAccounts.CellDoubleClick
+    Private Sub dgvAccounts_CellDoubleClick(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellEventArgs) Handles dgvAccounts.CellDoubleClick
         Dim bError As Boolean = False
         ' A header cell (row -1) holds no account.
         If nCurrentRow < 0 Then Exit Sub
@@ -285,7 +285,7 @@ Public Class frmAccounts
         dgvAccounts.Sort(dgvAccounts.Columns(0), System.ComponentModel.ListSortDirection.Ascending)
 
         Dim objStreamWriter As StreamWriter
-        objStreamWriter = File.CreateText(sFileName)
+        objStreamWriter = File.CreateText(sAccountFile)
         objStreamWriter.WriteLine(CDSSLIB.ENCRYPT(sMasterPassword))
         Dim sAccount As String
         Dim sUrL As String
@@ -312,8 +312,8 @@ Public Class frmAccounts
         objStreamWriter = Nothing
 
         Dim objStreamWriter2 As StreamWriter
-        ' Write order must match the reading order in Form1_Load.
-        objStreamWriter2 = File.CreateText(sFileName2)
+        ' Write order must match the reading order in frmAccounts_Load.
+        objStreamWriter2 = File.CreateText(sGridFile)
         objStreamWriter2.WriteLine(Me.Left)
         objStreamWriter2.WriteLine(Me.Top)
         objStreamWriter2.WriteLine(Me.Width)
