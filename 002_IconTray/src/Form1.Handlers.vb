@@ -2,7 +2,7 @@ Imports System.Reflection
 Imports System.IO
 Imports System.Security.AccessControl
 Imports System.Runtime.InteropServices
-Imports CDSSCLASSLIBRARY.CDSSLIB
+Imports ZALDEMEX_ClassLibrary.ZALDEMEX_Libary
 Imports System.Drawing.Text
 Imports System.Management
 
@@ -101,7 +101,6 @@ Partial Public Class Form1 : Inherits System.Windows.Forms.Form
     End Sub
 
     Private Sub nfiDateOfMonth_MouseMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles nfiDateOfMonth.MouseMove
-        Dim ts As TimeSpan = GetSystemUpTime()
         sSysTimeUp = "Click this icon to put the PC into auto standby mode"
         nfiDateOfMonth.Text = sSysTimeUp
     End Sub

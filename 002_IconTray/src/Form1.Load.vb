@@ -1,5 +1,5 @@
 Imports ZALDEMEX_ClassLibrary
-Imports ZALDEMEX_ClassLibrary.CDSSLIB
+Imports ZALDEMEX_ClassLibrary.ZALDEMEX_Libary
 Imports System.IO
 Imports System.Runtime.InteropServices
 Imports System.Runtime.Serialization.Formatters.Binary
@@ -177,7 +177,7 @@ Partial Public Class Form1
             If nResizeModeIndex >= cboResizeMode.Items.Count Then
                 .SelectedIndex = cboResizeMode.Items.Count - 1
             Else
-                .SelectedIndex = CInt(Convert.ToInt32(hshAppSettings("Settings_ResizeModeIndex")))
+                .SelectedIndex = nResizeModeIndex
             End If
         End With
 
@@ -300,7 +300,7 @@ Partial Public Class Form1
         End If
     End Sub
 
-#Region " Get Last Start Time Of The Machine "
+#Region " Get System Up Time "
 
     Public Function GetSystemUpTime() As TimeSpan
         Dim upTime As New System.Diagnostics.PerformanceCounter("System", "System Up Time")
@@ -309,7 +309,7 @@ Partial Public Class Form1
         upTime.Dispose()
     End Function
 
-#End Region 'GET LAST START TIME OF THE MACHINE
+#End Region 'GET SYSTEM UP TIME
 
 #Region " Get Last Start Date & Time Of The Machine "
 

@@ -1,5 +1,5 @@
 Imports Microsoft.Win32
-Imports CDSS_ClassLibrary
+Imports ZALDEMEX_ClassLibrary
 
 Partial Public Class Form1
     Inherits System.Windows.Forms.Form
