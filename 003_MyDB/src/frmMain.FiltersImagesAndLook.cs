@@ -101,7 +101,7 @@ namespace MyDB
             hshCFGItems["Image Folder " + cmbTables.Text + "." + cboImgFields.Text] = txtImageFolder.Text;
         }
 
-        private void bntSelectTrailerFolder_Click(object sender, EventArgs e)
+        private void btnSelectTrailerFolder_Click(object sender, EventArgs e)
         {
             folderBrowserDialog1.SelectedPath = txtTrailerFolder.Text;
             if (folderBrowserDialog1.ShowDialog() == DialogResult.OK)

@@ -137,7 +137,7 @@ namespace MyDB
         private ToolStripButton toolStripButton1;
         private ProgressBar prgProgress;
         private Label lblNumMoviesPerPage;
-        private Button bntSelectTrailerFolder;
+        private Button btnSelectTrailerFolder;
         private Label lblTrailerFolder;
         /// <summary>
         /// Created with the components container, like toolTip1, so both are disposed along with
@@ -262,7 +262,7 @@ namespace MyDB
             this.prgProgress = new System.Windows.Forms.ProgressBar();
             this.lblNumMoviesPerPage = new System.Windows.Forms.Label();
             this.bindingSource1 = new System.Windows.Forms.BindingSource(this.components);
-            this.bntSelectTrailerFolder = new System.Windows.Forms.Button();
+            this.btnSelectTrailerFolder = new System.Windows.Forms.Button();
             this.lblTrailerFolder = new System.Windows.Forms.Label();
             ((System.ComponentModel.ISupportInitialize)(this.userDataGridView)).BeginInit();
             ((System.ComponentModel.ISupportInitialize)(this.picLogo)).BeginInit();
@@ -1406,16 +1406,16 @@ namespace MyDB
             this.lblNumMoviesPerPage.TextAlign = System.Drawing.ContentAlignment.MiddleRight;
             this.lblNumMoviesPerPage.Visible = false;
             // 
-            // bntSelectTrailerFolder
+            // btnSelectTrailerFolder
             // 
-            this.bntSelectTrailerFolder.Anchor = ((System.Windows.Forms.AnchorStyles)((System.Windows.Forms.AnchorStyles.Bottom | System.Windows.Forms.AnchorStyles.Left)));
-            this.bntSelectTrailerFolder.Location = new System.Drawing.Point(315, 619);
-            this.bntSelectTrailerFolder.Name = "bntSelectTrailerFolder";
-            this.bntSelectTrailerFolder.Size = new System.Drawing.Size(27, 23);
-            this.bntSelectTrailerFolder.TabIndex = 101;
-            this.bntSelectTrailerFolder.Text = "...";
-            this.bntSelectTrailerFolder.UseVisualStyleBackColor = true;
-            this.bntSelectTrailerFolder.Click += new System.EventHandler(this.bntSelectTrailerFolder_Click);
+            this.btnSelectTrailerFolder.Anchor = ((System.Windows.Forms.AnchorStyles)((System.Windows.Forms.AnchorStyles.Bottom | System.Windows.Forms.AnchorStyles.Left)));
+            this.btnSelectTrailerFolder.Location = new System.Drawing.Point(315, 619);
+            this.btnSelectTrailerFolder.Name = "btnSelectTrailerFolder";
+            this.btnSelectTrailerFolder.Size = new System.Drawing.Size(27, 23);
+            this.btnSelectTrailerFolder.TabIndex = 101;
+            this.btnSelectTrailerFolder.Text = "...";
+            this.btnSelectTrailerFolder.UseVisualStyleBackColor = true;
+            this.btnSelectTrailerFolder.Click += new System.EventHandler(this.btnSelectTrailerFolder_Click);
             // 
             // lblTrailerFolder
             // 
@@ -1432,7 +1432,7 @@ namespace MyDB
             this.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font;
             this.ClientSize = new System.Drawing.Size(1006, 656);
             this.Controls.Add(this.txtTrailerFolder);
-            this.Controls.Add(this.bntSelectTrailerFolder);
+            this.Controls.Add(this.btnSelectTrailerFolder);
             this.Controls.Add(this.lblTrailerFolder);
             this.Controls.Add(this.btnFindMovie);
             this.Controls.Add(this.lblNumMoviesPerPage);
