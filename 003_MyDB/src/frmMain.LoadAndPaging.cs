@@ -182,10 +182,10 @@ namespace MyDB
                 if (!sVal.Contains("->"))
                     continue;
                 int dash = sVal.IndexOf("->");
-                int eventer = sVal.IndexOf(".", dash);
-                int equals = sVal.IndexOf("=", eventer);
-                string sTable = sVal.Substring(dash + 3, eventer - dash - 3);
-                string sKey = sVal.Substring(eventer + 1, equals - eventer - 1);
+                int dot = sVal.IndexOf(".", dash);
+                int equals = sVal.IndexOf("=", dot);
+                string sTable = sVal.Substring(dash + 3, dot - dash - 3);
+                string sKey = sVal.Substring(dot + 1, equals - dot - 1);
                 string sText = sVal.Substring(equals + 1);
                 DataSet ds = new DataSet();
                 new OleDbDataAdapter("select [" + sKey + "], [" + sText + "] from " + sTable + " Order By [" + sText + "]", connectionString).Fill(ds, sTable);

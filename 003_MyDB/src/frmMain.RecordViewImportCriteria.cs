@@ -38,7 +38,7 @@ namespace MyDB
       int indexStart = 0;
       int indexEnd = 0;
       string sFieldname = null;
-      string sFieldType = null;
+      string sFieldLength = null;
 
       if (labels != null)
         labels.Clear();
@@ -143,18 +143,18 @@ namespace MyDB
               int equals;
               string sValField;
 
-              int eventer = sVal.IndexOf(".");
+              int dot = sVal.IndexOf(".");
 
               equals = sVal.IndexOf("=");
               sValField = sVal.Substring(equals + 1, (sVal.Length - equals) - 1);
 
-              string sFieldName = sVal.Substring((eventer + 1), (equals - eventer) - 1);
+              string sFieldName = sVal.Substring((dot + 1), (equals - dot) - 1);
 
               // A lookup entry reads "Field -> Table.Key=Text"; the first "." must be the one
-              // after the table name. For "Genre -> Genres.ID=Name", dash 6 and eventer 15 give
+              // after the table name. For "Genre -> Genres.ID=Name", dash 6 and dot 15 give
               // tableName "Genres" (9 to 15), sFieldName "ID" and sValField "Name".
               int dash = sVal.IndexOf("->");
-              string tableName = sVal.Substring((dash + 3), (eventer - dash) - 3);
+              string tableName = sVal.Substring((dash + 3), (dot - dash) - 3);
 
 
               OleDbDataAdapter pkDataAdapter = new OleDbDataAdapter("select [" + sFieldName + "], [" + sValField + "] from " + tableName + " Order By [" + sValField + "]", connectionString);
@@ -165,10 +165,10 @@ namespace MyDB
               int nRowsTables = LinkDataSet.Tables[tableName].Rows.Count;
 
               nComboIndex = -1;
-              for (int num = 0; num < nRowsTables; num++)
+              for (int nRow = 0; nRow < nRowsTables; nRow++)
               {
-                int nVal = Convert.ToInt32(LinkDataSet.Tables[tableName].Rows[num][0]);
-                string sCurrItm = LinkDataSet.Tables[tableName].Rows[num][1].ToString();
+                int nVal = Convert.ToInt32(LinkDataSet.Tables[tableName].Rows[nRow][0]);
+                string sCurrItm = LinkDataSet.Tables[tableName].Rows[nRow][1].ToString();
                 if (nMaxFieldLen < sCurrItm.Length)
                   nMaxFieldLen = sCurrItm.Length;
 
@@ -176,7 +176,7 @@ namespace MyDB
                 // Keys are compared as strings. A DBNull cell gives "", so nothing matches and the
                 // combo is left with no selection.
                 if (nVal.ToString() == userDataGridView.Rows[e.RowIndex].Cells[cnt].Value.ToString())
-                  nComboIndex = num;
+                  nComboIndex = nRow;
               }
 
               // Width is at least 10 characters at 7 px each, so 70 px; a 25-character longest
@@ -225,15 +225,15 @@ namespace MyDB
                   // is used here. A length of "0" or "" makes a multiline memo box.
                   sVal = sltTablesFields[cmbTables.Text].ToString();
                   sFieldValues = sVal.Split(sDelimiter);
-                  for (int num = 0; num < sFieldValues.GetLength(0); num++)
+                  for (int nField = 0; nField < sFieldValues.GetLength(0); nField++)
                   {
-                    indexStart = sFieldValues[num].IndexOf("|");
-                    indexEnd = sFieldValues[num].IndexOf("|", indexStart + 1);
-                    sFieldname = sFieldValues[num].Substring(0, indexStart);
+                    indexStart = sFieldValues[nField].IndexOf("|");
+                    indexEnd = sFieldValues[nField].IndexOf("|", indexStart + 1);
+                    sFieldname = sFieldValues[nField].Substring(0, indexStart);
                     if (sFieldname == column.ColumnName)
                     {
-                      sFieldType = sFieldValues[num].Substring(indexEnd + 1);
-                      if ((sFieldType == "0") || (sFieldType == ""))
+                      sFieldLength = sFieldValues[nField].Substring(indexEnd + 1);
+                      if ((sFieldLength == "0") || (sFieldLength == ""))
                       {
                         ((TextBox)textboxes[textnum]).Multiline = true;
                         ((TextBox)textboxes[textnum]).ScrollBars = ScrollBars.Vertical;
@@ -254,7 +254,7 @@ namespace MyDB
                         // Gives 12 px per character, capped to the dialog width less the label
                         // column and a 60 px margin. Length 50 gives 600; with sRVWidth 420 and
                         // nDataStart 80 it is capped at 280.
-                        nMaxFieldLength = 12 * Convert.ToInt32(sFieldType);
+                        nMaxFieldLength = 12 * Convert.ToInt32(sFieldLength);
                         nMemoWidthMax = Convert.ToInt32(sRVWidth) - nDataStart - 60;
 
                         if (nMaxFieldLength > nMemoWidthMax)
@@ -313,7 +313,7 @@ namespace MyDB
               }
             case "System.DateTime":
               {
-                userDataGridView.Rows[e.RowIndex].Cells[cnt].Value = Convert.ToDateTime(((DateTimePicker)dtpickers[dtpnum]).Value);
+                userDataGridView.Rows[e.RowIndex].Cells[cnt].Value = ((DateTimePicker)dtpickers[dtpnum]).Value;
                 dtpnum++;
                 break;
               }
@@ -337,9 +337,9 @@ namespace MyDB
 
                 if (sVal.Contains("->"))
                 {
-                  int eventer = sVal.IndexOf(".");
+                  int dot = sVal.IndexOf(".");
                   int dash = sVal.IndexOf("->");
-                  string tableName = sVal.Substring((dash + 3), (eventer - dash) - 3);
+                  string tableName = sVal.Substring((dash + 3), (dot - dash) - 3);
 
                   int sel;
                   sel = ((ComboBox)comboboxes[comboboxnum]).SelectedIndex;
@@ -368,7 +368,6 @@ namespace MyDB
                     {
                       string sTemp = ((TextBox)textboxes[textnum]).Text;
                       int n1 = sTemp.IndexOf("$");
-                      int n2 = sTemp.IndexOf(")");
                       sTemp = sTemp.Substring(n1 + 1, sTemp.Length - n1 - 2);
                       userDataGridView.Rows[e.RowIndex].Cells[cnt].Value = -Convert.ToDecimal(sTemp);
 
@@ -550,12 +549,12 @@ namespace MyDB
         Hashtable htFieldNameType = new Hashtable();
 
         // Maps field name to the type code between the first and second "|".
-        for (int num = 0; num < sFieldValues.GetLength(0); num++)
+        for (int nField = 0; nField < sFieldValues.GetLength(0); nField++)
         {
-          indexStart = sFieldValues[num].IndexOf("|");
-          indexEnd = sFieldValues[num].IndexOf("|", indexStart + 1);
-          sFieldName = sFieldValues[num].Substring(0, indexStart);
-          sFieldType = sFieldValues[num].Substring(indexStart + 1, indexEnd - indexStart - 1);
+          indexStart = sFieldValues[nField].IndexOf("|");
+          indexEnd = sFieldValues[nField].IndexOf("|", indexStart + 1);
+          sFieldName = sFieldValues[nField].Substring(0, indexStart);
+          sFieldType = sFieldValues[nField].Substring(indexStart + 1, indexEnd - indexStart - 1);
           htFieldNameType[sFieldName] = sFieldType;
        }
 
@@ -571,30 +570,30 @@ namespace MyDB
 
             // Column names cover every list field except the primary key, by its field name (a
             // linked field without its " -> ..." part), and are rebuilt for each line.
-            for (int num = 0; num < lstFields.Items.Count; num++)
-              if (lstFields.Items[num].ToString() != sPkField)
-                sInsertColumnNames = sInsertColumnNames + "[" + FieldName(lstFields.Items[num].ToString()) + "],";
+            for (int nField = 0; nField < lstFields.Items.Count; nField++)
+              if (lstFields.Items[nField].ToString() != sPkField)
+                sInsertColumnNames = sInsertColumnNames + "[" + FieldName(lstFields.Items[nField].ToString()) + "],";
 
             OleDbCommand cmd = new OleDbCommand();
             // Values are taken by position: CSV column nColumn feeds the same list field as the
             // column names, the key skipped. The file's columns must follow the current field
             // order. A comma inside a value splits it.
             int nColumn = 0;
-            for (int num = 0; num < lstFields.Items.Count; num++)
-              if (lstFields.Items[num].ToString() != sPkField)
-              switch (htFieldNameType[FieldName(lstFields.Items[num].ToString())].ToString())
+            for (int nField = 0; nField < lstFields.Items.Count; nField++)
+              if (lstFields.Items[nField].ToString() != sPkField)
+              switch (htFieldNameType[FieldName(lstFields.Items[nField].ToString())].ToString())
               {
                 case "7":
                 case "130":
                   sInsertValue = sInsertValue + "?,";
                   // OleDb binds "?" placeholders by position; the parameter names are not used for
                   // binding.
-                  cmd.Parameters.AddWithValue("@p" + num, sFieldValues[nColumn++]);
+                  cmd.Parameters.AddWithValue("@p" + nField, sFieldValues[nColumn++]);
                   break;
                 default:
                   sInsertValue = sInsertValue + "?,";
                   // Apart from types 7 and 130, an empty CSV value is inserted as DBNull.
-                  cmd.Parameters.AddWithValue("@p" + num, sFieldValues[nColumn] == "" ? (object)DBNull.Value : sFieldValues[nColumn]);
+                  cmd.Parameters.AddWithValue("@p" + nField, sFieldValues[nColumn] == "" ? (object)DBNull.Value : sFieldValues[nColumn]);
                   nColumn++;
                   break;
               }
@@ -683,9 +682,9 @@ namespace MyDB
       // "Genre".
       string fieldName = dash > 0 ? lstFields.Text.Substring(0, dash - 1) : lstFields.Text;
 
-      string sTypeLenod = sGetFieldLengthAndType(cmbTables.Text, fieldName);
+      string sLengthAndType = sGetFieldLengthAndType(cmbTables.Text, fieldName);
       // The part after the first "|" is the type code, checked against 7 and 130 below.
-      int nTypeLenod = Convert.ToInt32(sTypeLenod.Substring(sTypeLenod.IndexOf("|") + 1));
+      int nFieldType = Convert.ToInt32(sLengthAndType.Substring(sLengthAndType.IndexOf("|") + 1));
 
       switch (cboCondOp.SelectedIndex)
       {
@@ -711,10 +710,10 @@ namespace MyDB
                 else
                   filterValue = "= false";
             else
-              if (nTypeLenod == 7)
+              if (nFieldType == 7)
                 filterValue = " = #" + txtCriteria.Text + "#";
               else
-                if (nTypeLenod == 130)
+                if (nFieldType == 130)
                   filterValue = " = '" + txtCriteria.Text + "'";
                 else
                   filterValue = " = " + txtCriteria.Text;
@@ -725,38 +724,38 @@ namespace MyDB
           break;
 
         case 3:		// Greater Than
-          if (nTypeLenod == 7)
+          if (nFieldType == 7)
             filterValue = " > #" + txtCriteria.Text + "#";
           else
             filterValue = " > " + txtCriteria.Text;
           break;
 
         case 4:		// Greater Than or Equal to
-          if (nTypeLenod == 7)
+          if (nFieldType == 7)
             filterValue = " >= #" + txtCriteria.Text + "#";
           else
             filterValue = " >= " + txtCriteria.Text;
           break;
 
         case 5:		// Less Than
-          if (nTypeLenod == 7)
+          if (nFieldType == 7)
             filterValue = " < #" + txtCriteria.Text + "#";
           else
             filterValue = " < " + txtCriteria.Text;
           break;
 
         case 6:		// Less Than or Equal to
-          if (nTypeLenod == 7)
+          if (nFieldType == 7)
             filterValue = " <= #" + txtCriteria.Text + "#";
           else
             filterValue = " <= " + txtCriteria.Text;
           break;
 
         case 7:		// Is Not Exactly
-          if (nTypeLenod == 7)
+          if (nFieldType == 7)
             filterValue = " <> #" + txtCriteria.Text + "#";
           else
-            if (nTypeLenod == 130)
+            if (nFieldType == 130)
               filterValue = " <> '" + txtCriteria.Text + "'";
             else
               filterValue = " <> " + txtCriteria.Text;
