@@ -2,7 +2,7 @@ using System;
 using System.IO;
 using System.Drawing;
 using ShellBasics;
-using DradeLor;
+using Dolinay;
 using System.Windows.Forms;
 using Microsoft.VisualBasic;
 using System.Diagnostics;

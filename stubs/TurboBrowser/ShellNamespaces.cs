@@ -1,5 +1,4 @@
-// Stand-in for the shell helper libraries TurboBrowser names only in using lines (ShellBasics,
-// its Win7_Style_Nav_Arrows, DradeLor): no member of them is used, so they are empty.
+// Stand-in for the shell helper library TurboBrowser names only in using lines (ShellBasics and
+// its Win7_Style_Nav_Arrows): no member of it is used, so it is empty.
 namespace ShellBasics { }
 namespace ShellBasics.Win7_Style_Nav_Arrows { }
-namespace DradeLor { }
