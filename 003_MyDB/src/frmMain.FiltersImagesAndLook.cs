@@ -272,7 +272,7 @@ namespace MyDB
             ChooseColor(userDataGridView.ColumnHeadersDefaultCellStyle, "Column Headings");
         }
 
-        private void setFontToolStripMenuItem_Click(object sender, EventArgs e)
+        private void setRowsFontToolStripMenuItem_Click(object sender, EventArgs e)
         {
             ChooseFont(userDataGridView.RowsDefaultCellStyle, "Rows");
         }
@@ -393,7 +393,7 @@ namespace MyDB
         #endregion
 
         // Paging keys: Page Up and Down, Ctrl+Home and Ctrl+End; F5 loads the page again.
-        private void frmPortal_KeyDown(object sender, KeyEventArgs e)
+        private void frmMain_KeyDown(object sender, KeyEventArgs e)
         {
             if (e.KeyCode == Keys.PageDown) toolStripButton_NextPage.PerformClick();
             else if (e.KeyCode == Keys.PageUp) toolStripButton_PreviousPage.PerformClick();
@@ -405,7 +405,7 @@ namespace MyDB
         }
 
         // The progress bar lies over the page-size box: it is shown only while a page loads.
-        private void frmPortal_Resize(object sender, EventArgs e)
+        private void frmMain_Resize(object sender, EventArgs e)
         {
             prgProgress.Visible = false;
         }

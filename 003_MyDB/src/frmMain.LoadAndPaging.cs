@@ -15,7 +15,7 @@ namespace MyDB
         /// Reads the settings, checks the trial, opens the database (asked for on the first start)
         /// and comes back to the last table with its options.
         /// </summary>
-        private void frmPortal_Load(object sender, EventArgs e)
+        private void frmMain_Load(object sender, EventArgs e)
         {
             if (File.Exists(sCFGFile))
                 CD_Library.frmCDLIBMain.CFGFile_IO(sCFGFile, hshCFGItems, "read");

@@ -147,7 +147,7 @@ namespace MyDB
         /// <summary>
         /// Before any property is set, layout is suspended and the grid, picture box and binding
         /// source enter BeginInit. They are released in reverse order at the end, so a setting
-        /// moved outside that window applies mid-layout. KeyPreview is set so frmPortal_KeyDown
+        /// moved outside that window applies mid-layout. KeyPreview is set so frmMain_KeyDown
         /// sees keys before the focused control does.
         /// </summary>
         void InitializeComponent()
@@ -1000,7 +1000,7 @@ namespace MyDB
             this.setRowsFontToolStripMenuItem.Name = "setRowsFontToolStripMenuItem";
             this.setRowsFontToolStripMenuItem.Size = new System.Drawing.Size(291, 22);
             this.setRowsFontToolStripMenuItem.Text = "Set Rows Font && Color";
-            this.setRowsFontToolStripMenuItem.Click += new System.EventHandler(this.setFontToolStripMenuItem_Click);
+            this.setRowsFontToolStripMenuItem.Click += new System.EventHandler(this.setRowsFontToolStripMenuItem_Click);
             // 
             // setRowsColorToolStripMenuItem
             // 
@@ -1464,10 +1464,10 @@ namespace MyDB
             this.MaximizeBox = false;
             this.Name = "frmMain";
             this.Text = "Movie Library";
-            this.Load += new System.EventHandler(this.frmPortal_Load);
+            this.Load += new System.EventHandler(this.frmMain_Load);
             this.FormClosing += new System.Windows.Forms.FormClosingEventHandler(this.frmMain_FormClosing);
-            this.Resize += new System.EventHandler(this.frmPortal_Resize);
-            this.KeyDown += new System.Windows.Forms.KeyEventHandler(this.frmPortal_KeyDown);
+            this.Resize += new System.EventHandler(this.frmMain_Resize);
+            this.KeyDown += new System.Windows.Forms.KeyEventHandler(this.frmMain_KeyDown);
             ((System.ComponentModel.ISupportInitialize)(this.userDataGridView)).EndInit();
             ((System.ComponentModel.ISupportInitialize)(this.picLogo)).EndInit();
             this.menuStrip1.ResumeLayout(false);

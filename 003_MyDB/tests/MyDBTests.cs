@@ -699,11 +699,11 @@ public class MyDBTests
         Assert.True(WaitFor(() => File.Exists("stand-ins.log")));
         Assert.Equal("chmsee " + Path.Combine(Application.StartupPath, "MyDB.chm"), File.ReadAllText("stand-ins.log").Trim());
 
-        Call(form, "frmPortal_KeyDown", form, new KeyEventArgs(Keys.PageDown));
+        Call(form, "frmMain_KeyDown", form, new KeyEventArgs(Keys.PageDown));
         Assert.Equal(new[] { "C", "D" }, Titles(form));
-        Call(form, "frmPortal_KeyDown", form, new KeyEventArgs(Keys.Control | Keys.End));
+        Call(form, "frmMain_KeyDown", form, new KeyEventArgs(Keys.Control | Keys.End));
         Assert.Equal(new[] { "E" }, Titles(form));
-        Call(form, "frmPortal_KeyDown", form, new KeyEventArgs(Keys.PageUp));
+        Call(form, "frmMain_KeyDown", form, new KeyEventArgs(Keys.PageUp));
         Assert.Equal(new[] { "C", "D" }, Titles(form));
     }
 }
