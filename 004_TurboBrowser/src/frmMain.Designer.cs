@@ -672,7 +672,7 @@ namespace TurboBrowser
             this.ejectDriveToolStripMenuItem1.Click += this.ejectDriveToolStripMenuItem1_Click;
             this.ejectDriveToolStripMenuItem2.Click += this.ejectDriveToolStripMenuItem2_Click;
             this.exitToolStripMenuItem1.Click += this.exitToolStripMenuItem1_Click;
-            this.exitToolStripButton.Click += this.exitToolStripMenuItem1_Click_1;
+            this.exitToolStripButton.Click += this.exitToolStripButton_Click;
             this.exitToolStripMenuItemExit.Click += this.exitToolStripMenuItemExit_Click;
             this.formatDriveToolStripMenuItem1.Click += this.formatDriveToolStripMenuItem1_Click;
             this.formatDriveToolStripMenuItem.Click += this.formatDriveToolStripMenuItem_Click;

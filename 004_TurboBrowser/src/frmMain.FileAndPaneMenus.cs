@@ -973,7 +973,7 @@ namespace TurboBrowser
             }
         }
 
-        private void exitToolStripMenuItem1_Click_1(object sender, EventArgs e)
+        private void exitToolStripButton_Click(object sender, EventArgs e)
         {
             Close();
         }
