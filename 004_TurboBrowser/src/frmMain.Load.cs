@@ -417,6 +417,8 @@ namespace TurboBrowser {
                 File.Delete(sNodes1FileName);
             }
             toolStripStatusLabel1.Text = sUpperPaneFolder;
+            // The parent, as a click in the tree sets it, is where removing the folder moves the pane.
+            sParentNode1 = Path.GetDirectoryName(sUpperPaneFolder);
             PopulateGridView1();
             if (onToolStripMenuItem.Checked == true) {
                 fe.CreateTree(treeView2);
@@ -432,6 +434,7 @@ namespace TurboBrowser {
                     File.Delete(sNodes2FileName);
                 }
                 toolStripStatusLabel2.Text = sLowerPaneFolder;
+                sParentNode2 = Path.GetDirectoryName(sLowerPaneFolder);
                 PopulateGridView2();
                 // Half the height can fall outside the splitter's allowed range on a small window.
                 // Setting it then throws, and the error is ignored.

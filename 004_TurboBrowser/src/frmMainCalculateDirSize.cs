@@ -537,6 +537,7 @@ namespace TurboBrowser
 
                 sUpperPaneFolder = sParentNode1;
                 GetDesktopUpperFolder();
+                hshCFGItems["Upper Pane Folder"] = sUpperPaneFolder;
 
                 // save in txt file...
                 try
@@ -624,6 +625,7 @@ namespace TurboBrowser
 
                 sLowerPaneFolder = sParentNode2;
                 GetDesktopLowerFolder();
+                hshCFGItems["Lower Pane Folder"] = sLowerPaneFolder;
 
                 // save in txt file...
                 try

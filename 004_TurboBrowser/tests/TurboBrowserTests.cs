@@ -397,7 +397,18 @@ public class TurboBrowserTests : IDisposable
         if (InProgramFolder()) return;
         string upper = MakeFolder("upper", 10);
         string inner = MakeFolder("upper/inner", 20);
-        frmMain form = Start(upper, upper);
+        // The pane opened on the folder from the settings, nothing clicked in its tree, goes up to
+        // the parent.
+        frmMain form = Start(inner, upper);
+        Answer("OK");
+        Get<ToolStripMenuItem>(form, "removeCurrentFolderIncludingAllSubFoldersToolStripMenuItem").PerformClick();
+        Assert.Empty(Seen);
+        Assert.Equal(upper, Get<ToolStripStatusLabel>(form, "toolStripStatusLabel1").Text);
+        Assert.Equal(new[] { "a.txt" }, Names(Get<DataGridView>(form, "dataGridView1")));
+        Assert.Equal("Turbo Browser", form.Text);
+        Assert.Equal(upper, Get<Hashtable>(form, "hshCFGItems")["Upper Pane Folder"]);
+
+        MakeFolder("upper/inner", 20);
         SelectInUpperTree(form, inner);
         Get<ToolStripMenuItem>(form, "removeCurrentFolderIncludingAllSubFoldersToolStripMenuItem").PerformClick();
         Assert.False(Directory.Exists(inner));
