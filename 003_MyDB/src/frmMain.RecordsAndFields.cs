@@ -89,6 +89,11 @@ namespace MyDB
             userDataGridView.EndEdit();
             bindingSource1.EndEdit();
             string[] sFields = userTable.Columns.Cast<DataColumn>().Select(c => c.ColumnName).Where(c => c != PrimaryKey).ToArray();
+            // Mono's grid writes a date's empty text as DateTime.MinValue when its edit ends; in a
+            // row the grid added, that is taken back, as nothing was typed there.
+            foreach (DataRow row in userTable.Rows.Cast<DataRow>().Where(r => r.RowState == DataRowState.Added))
+                foreach (string sField in sFields.Where(f => DateTime.MinValue.Equals(row[f])))
+                    row[sField] = DBNull.Value;
             // The grid adds a row as soon as its new row is entered; one nothing was typed into is
             // left out.
             DataRow[] changed = userTable.Rows.Cast<DataRow>().Where(r => r.RowState == DataRowState.Modified || (r.RowState == DataRowState.Added && sFields.Any(f => !(r[f] is DBNull)))).ToArray();

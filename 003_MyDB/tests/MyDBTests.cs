@@ -289,8 +289,11 @@ public class MyDBTests
         Application.DoEvents();
         Assert.Equal("Bravo", Query("SELECT Title FROM Movies WHERE ID = 2"));
 
-        // The new row adds a record only when something is typed into it.
-        grid.CurrentCell = grid.Rows[grid.NewRowIndex].Cells["Title"];
+        // The new row adds a record only when something is typed into it, also when an edit of
+        // its date ends with nothing typed.
+        grid.CurrentCell = grid.Rows[grid.NewRowIndex].Cells["Released"];
+        Application.DoEvents();
+        grid.BeginEdit(true);
         grid.CurrentCell = grid.Rows[0].Cells["Title"];
         Application.DoEvents();
         Assert.Equal("5", Query("SELECT COUNT(*) FROM Movies"));
@@ -619,15 +622,20 @@ public class MyDBTests
     {
         if (InProgramFolder()) return;
         MakeDatabase();
-        frmMain form = Start("Table", "Movies", "Rows Background Color", "-65536", "Column Headings Font", "DejaVu Serif, 14pt");
+        frmMain form = Start("Table", "Movies", "Rows Background Color", "-65536", "Column Headings Font", "DejaVu Serif, 14pt", "Rows Font", "DejaVu Sans, 14pt");
         DataGridView grid = Grid(form);
         Assert.Equal(-65536, grid.RowsDefaultCellStyle.BackColor.ToArgb());
         Assert.Equal("DejaVu Serif", grid.ColumnHeadersDefaultCellStyle.Font.Name);
         Assert.True(grid.ColumnHeadersHeight > grid.ColumnHeadersDefaultCellStyle.Font.Height);
+        // The rows are as high as their font needs, at the start and after a font is chosen.
+        void RowsFitTheirFont() => Assert.All(grid.Rows.Cast<DataGridViewRow>(), r => Assert.True(r.Height > grid.RowsDefaultCellStyle.Font.Height));
+        RowsFitTheirFont();
 
         Answer("OK", "OK", "OK", "OK");
         Click(form, "setColumnFontToolStripMenuItem");
+        grid.RowsDefaultCellStyle.Font = new System.Drawing.Font("DejaVu Sans", 20);
         Click(form, "setRowsFontToolStripMenuItem");
+        RowsFitTheirFont();
         Click(form, "setColumnHeadingsColorToolStripMenuItem");
         grid.CurrentCell = grid.Rows[0].Cells["Title"];
         Click(form, "setColumnsBackgroundColorToolStripMenuItem");
