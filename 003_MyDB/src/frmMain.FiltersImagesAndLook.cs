@@ -234,6 +234,10 @@ namespace MyDB
                 column.DefaultCellStyle = new DataGridViewCellStyle();
                 ApplyStyle(column.DefaultCellStyle, ColumnKey(column));
             }
+            // The rows' height follows the largest font that they show, as the headings' does.
+            userDataGridView.RowTemplate.Height = userDataGridView.Columns.Cast<DataGridViewColumn>().Select(c => c.DefaultCellStyle.Font).Append(userDataGridView.RowsDefaultCellStyle.Font ?? userDataGridView.Font).Where(f => f != null).Max(f => f.Height) + 9;
+            foreach (DataGridViewRow row in userDataGridView.Rows)
+                row.Height = userDataGridView.RowTemplate.Height;
             bLoadingPage = false;
         }
 
@@ -274,7 +278,8 @@ namespace MyDB
 
         private void setRowsFontToolStripMenuItem_Click(object sender, EventArgs e)
         {
-            ChooseFont(userDataGridView.RowsDefaultCellStyle, "Rows");
+            if (ChooseFont(userDataGridView.RowsDefaultCellStyle, "Rows"))
+                ApplyColumnLook();
         }
 
         private void setRowsColorToolStripMenuItem_Click(object sender, EventArgs e)
