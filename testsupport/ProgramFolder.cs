@@ -34,6 +34,9 @@ static class ProgramFolder
         string program = Path.GetFullPath(Path.Combine(tests, "../../../../../bin"));
         string folder = Path.Combine(Path.GetTempPath(), "program-" + Guid.NewGuid().ToString("N"));
         string[] kinds = { ".exe", ".dll", ".config", ".bat", ".ICO", ".EXE" };
+        // Every folder too, the empty ones included (TurboBrowser's drive C: stand-in).
+        foreach (string inner in Directory.GetDirectories(program, "*", SearchOption.AllDirectories))
+            Directory.CreateDirectory(Path.Combine(folder, inner.Substring(program.Length + 1)));
         foreach (string file in Directory.GetFiles(program, "*", SearchOption.AllDirectories).Where(f => kinds.Contains(Path.GetExtension(f))))
         {
             string target = Path.Combine(folder, file.Substring(program.Length + 1));
@@ -63,7 +66,8 @@ static class ProgramFolder
             if (!ended) p.Kill();
             p.WaitForExit();
             Directory.Delete(folder, true);
-            if (ended && (p.ExitCode == 0 || output.Result.TrimEnd().EndsWith(PassedLine))) return null;
+            // Only a test that ran to its end has passed: the program may end the process early.
+            if (ended && output.Result.TrimEnd().EndsWith(PassedLine)) return null;
             return test + (ended ? " failed:\n" : " timed out:\n") + output.Result + errors.Result;
         }
     }

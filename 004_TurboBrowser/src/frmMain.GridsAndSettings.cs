@@ -74,10 +74,12 @@ namespace TurboBrowser
                             DisconnectMappedDrive(toolStripStatusLabel1.Text.Substring(0, 2));
 
                         // bQuit makes CellValueNeeded and SaveSettings exit instead of reading
-                        // grids that were never filled.
+                        // grids that were never filled. Application.Exit closes the window;
+                        // Environment.Exit then ends the process, as Mono's message loop can miss
+                        // the quit that Application.Exit posts once the window is gone.
                         bQuit = true;
                         Application.Exit();
-                        return;
+                        System.Environment.Exit(0);
                     }
                 }
                 this.Cursor = Cursors.WaitCursor;
@@ -389,7 +391,7 @@ namespace TurboBrowser
 
                         bQuit = true;
                         Application.Exit();
-                        return;
+                        System.Environment.Exit(0);
                     }
                 }
                 this.Cursor = Cursors.WaitCursor;
@@ -721,8 +723,9 @@ namespace TurboBrowser
         private void SaveSettings()
         {
             // If loading failed, or the upper grid never got its columns, nothing is written.
-            // Reading Columns[0] to Columns[4] requires the columns to exist.
-            if (bQuit || dataGridView1.Columns.Count == 0) { Application.Exit(); return; }
+            // Reading Columns[0] to Columns[4] requires the columns to exist. The window is closing
+            // already: Application.Exit here would raise FormClosing again.
+            if (bQuit || dataGridView1.Columns.Count == 0) return;
             hshCFGItems["Main Left"] = this.Left.ToString();
             hshCFGItems["Main Top"] = this.Top.ToString();
             hshCFGItems["Main Width"] = this.Width.ToString();

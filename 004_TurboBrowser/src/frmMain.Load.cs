@@ -316,12 +316,13 @@ namespace TurboBrowser {
                     break;
             }
             // SetUpTree returns early when bQuit is set. The application then exits before any
-            // watcher is started. The return is needed because Application.Exit does not stop the
-            // rest of this method.
+            // watcher is started. Application.Exit closes the window but does not stop the rest of
+            // this method, and Mono's message loop misses its quit during the load, so
+            // Environment.Exit ends the process.
             SetUpTree();
             if (bQuit == true) {
                 Application.Exit();
-                return;
+                System.Environment.Exit(0);
             }
             // With no default case, any other value leaves all three rename items unchecked.
             switch (hshCFGItems["Rename Method"].ToString()) {

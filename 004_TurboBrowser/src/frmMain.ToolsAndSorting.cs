@@ -854,13 +854,14 @@ namespace TurboBrowser
 
         /// <summary>
         /// Any grid data error ends the application. bQuit is set before Exit so it is already true
-        /// while the form closes.
+        /// while the form closes; Environment.Exit then ends the process, as in PopulateGridView1.
         /// </summary>
         private void dataGridView1_DataError(object sender, DataGridViewDataErrorEventArgs e)
         {
             e.ThrowException = false;
             bQuit = true;
             Application.Exit();
+            System.Environment.Exit(0);
         }
 
         private void dataGridView2_DataError(object sender, DataGridViewDataErrorEventArgs e)
@@ -868,6 +869,7 @@ namespace TurboBrowser
             e.ThrowException = false;
             bQuit = true;
             Application.Exit();
+            System.Environment.Exit(0);
         }
 
         private void dataGridView1_KeyDown(object sender, KeyEventArgs e)

@@ -234,6 +234,27 @@ public class TurboBrowserTests : IDisposable
     }
 
     [Fact]
+    public void APaneWhoseSavedFolderIsGoneOpensOnDriveCAndExitKeepsIt()
+    {
+        if (InProgramFolder()) return;
+        string gone = Path.Combine(Application.StartupPath, "gone");
+        Answer("OK");
+        frmMain form = Start(gone, gone);
+        Application.DoEvents();
+
+        Assert.Empty(Seen);
+        Assert.Equal(@"c:\", Get<ToolStripStatusLabel>(form, "toolStripStatusLabel1").Text);
+        Assert.Equal(@"c:\", Get<ToolStripStatusLabel>(form, "toolStripStatusLabel2").Text);
+        Assert.Equal("Turbo Browser", form.Text);
+        Get<ToolStripMenuItem>(form, "exitToolStripMenuItemExit").PerformClick();
+        Application.DoEvents();
+        var items = new Hashtable();
+        frmCDLIBMain.CFGFile_IO(Settings, items, "read");
+        Assert.Equal(@"c:\", items["Upper Pane Folder"]);
+        Assert.Equal(@"c:\", items["Lower Pane Folder"]);
+    }
+
+    [Fact]
     public void FilesShownInTheTreeOpenOnceAndFoldersInBothTreesShowTheirPathAsTooltip()
     {
         if (InProgramFolder()) return;
