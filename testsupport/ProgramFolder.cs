@@ -34,15 +34,12 @@ static class ProgramFolder
         string program = Path.GetFullPath(Path.Combine(tests, "../../../../../bin"));
         string folder = Path.Combine(Path.GetTempPath(), "program-" + Guid.NewGuid().ToString("N"));
         string[] kinds = { ".exe", ".dll", ".config", ".bat", ".ICO", ".EXE" };
-        // Every folder too, the empty ones included (TurboBrowser's drive C: stand-in).
+        // Every folder first, the empty ones included (TurboBrowser's drive C: stand-in), then the files.
+        Directory.CreateDirectory(folder);
         foreach (string inner in Directory.GetDirectories(program, "*", SearchOption.AllDirectories))
             Directory.CreateDirectory(Path.Combine(folder, inner.Substring(program.Length + 1)));
         foreach (string file in Directory.GetFiles(program, "*", SearchOption.AllDirectories).Where(f => kinds.Contains(Path.GetExtension(f))))
-        {
-            string target = Path.Combine(folder, file.Substring(program.Length + 1));
-            Directory.CreateDirectory(Path.GetDirectoryName(target));
-            File.Copy(file, target);
-        }
+            File.Copy(file, Path.Combine(folder, file.Substring(program.Length + 1)));
         foreach (string file in Directory.GetFiles(tests).Concat(dataFiles.Select(f => Path.GetFullPath(Path.Combine(tests, f)))))
         {
             if (!File.Exists(Path.Combine(folder, Path.GetFileName(file)))) File.Copy(file, Path.Combine(folder, Path.GetFileName(file)));
